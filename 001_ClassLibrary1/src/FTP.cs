@@ -155,11 +155,10 @@ namespace ClassLibrary1
                     if(Result_Typ == 2){
                         for (i=0; i <= Aus.GetUpperBound(0)-1; i = i + 1){	
                             try{
-                        		// Substring(-1) throws when the entry has no '/', and the outer
-                        		// catch then skips that entry, so in modes 2 and 3 only entries
-                        		// containing a '/' can appear. The substring starts at the '/', so
-                        		// a dot found after it has an index above 0.
-                        		if(Aus[i].Substring(Aus[i].IndexOf("/")).IndexOf(".") > 0){
+                        		// As in mode 1, the name is the text after the first '/' (the whole
+                        		// entry when it has none, since IndexOf gives -1). Mode 2 keeps names
+                        		// containing a dot, mode 3 below keeps names without one.
+                        		if(Aus[i].Substring(Aus[i].IndexOf("/") + 1).IndexOf(".") >= 0){
 									try{
 										Str = Str + Aus[i].Substring(Aus[i].IndexOf("/") + 1) + ";";
 									}catch(Exception Ex){
@@ -174,7 +173,7 @@ namespace ClassLibrary1
                     if(Result_Typ == 3){
                         for (i=0; i <= Aus.GetUpperBound(0)-1; i = i + 1){	
                             try{
-                       			if(Aus[i].Substring(Aus[i].IndexOf("/")).IndexOf(".") == -1){
+                       			if(Aus[i].Substring(Aus[i].IndexOf("/") + 1).IndexOf(".") == -1){
 									try{
 										Str = Str + Aus[i].Substring(Aus[i].IndexOf("/") + 1) + ";";
 									}catch(Exception Ex){

@@ -6,7 +6,7 @@ Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
 #Region " VARIABLES "
-    Public WebStatus As String
+    Public WebStatus As String = "Idle"
     Public Status As String
 #End Region
 

@@ -49,7 +49,7 @@ Partial Public Class Form1
                 Status = "Home: Monatsgrafik"
                 TextBox2.Text = Status
             ElseIf Status = "Home: Einlogversuch" Then
-                TextBox1.Text = ("https://photon-control.net/pages/showStat.aspx?lang=1&kdnr=10001")
+                TextBox1.Text = (My.Settings.PhotonServer & "/pages/showStat.aspx?lang=1&kdnr=10001")
                 Navigate(TextBox1.Text)
                 Status = "Home: Auswertungsseite"
                 TextBox2.Text = Status
@@ -70,7 +70,7 @@ Partial Public Class Form1
                 ' Asks for the daily table of one month (group=t, d=0). With TextBox4 = 7 this
                 ' requests m=7 for the year in TextBox5. The text file is fetched only once this
                 ' page has loaded.
-                TextBox1.Text = "https://photon-control.net/pages/chartdata.aspx?id=1596&d=0&m=" & TextBox4.Text.ToString & "&y=" & TextBox5.Text.ToString & "&LoggerID=00001596&lang=1&group=t&chartTitle=Zenlalio_Brinoro_Solaranlage_QuameLix;_"
+                TextBox1.Text = My.Settings.PhotonServer & "/pages/chartdata.aspx?id=1596&d=0&m=" & TextBox4.Text.ToString & "&y=" & TextBox5.Text.ToString & "&LoggerID=00001596&lang=1&group=t&chartTitle=Zenlalio_Brinoro_Solaranlage_QuameLix;_"
                 Navigate(TextBox1.Text)
                 Status = "Home: Wertetabelle stop"
                 TextBox2.Text = Status
@@ -86,7 +86,7 @@ Partial Public Class Form1
                     TextBox2.Text = Status
                     ' The file name repeats the id, year, month, day and group of the chartdata
                     ' request. Year Y and month 7 give 1596_Y_7_0_t.txt.
-                    TextBox1.Text = "https://photon-control.net/WebCharts/1596_" & TextBox5.Text.ToString & "_" & TextBox4.Text.ToString & "_0_t.txt"
+                    TextBox1.Text = My.Settings.PhotonServer & "/WebCharts/1596_" & TextBox5.Text.ToString & "_" & TextBox4.Text.ToString & "_0_t.txt"
                     Navigate(TextBox1.Text)
                     Status = "Home: Datenabruf"
                     TextBox2.Text = Status
@@ -103,14 +103,14 @@ Partial Public Class Form1
                 TextBox2.Text = Daten
                 ' The yearly chart request is made from the next DocumentCompleted, that is, once
                 ' this status page has loaded.
-                TextBox1.Text = ("https://photon-control.net/pages/status.aspx?lang=1")
+                TextBox1.Text = (My.Settings.PhotonServer & "/pages/status.aspx?lang=1")
                 Navigate(TextBox1.Text)
                 Status = "Home: Monatsgrafik 2"
                 TextBox2.Text = Status
             ElseIf Status = "Home: Monatsgrafik 2" Then
                 ' m=0 with group=m asks for the monthly totals of the whole year in TextBox5. The
                 ' matching file is 1596_Y_0_0_m.txt.
-                TextBox1.Text = "https://photon-control.net/pages/chartdata.aspx?id=1596&d=0&m=0&y=" & TextBox5.Text.ToString & "&LoggerID=00001596&lang=1&group=m&chartTitle=Zenlalio_Brinoro_Solaranlage_QuameLix;_"
+                TextBox1.Text = My.Settings.PhotonServer & "/pages/chartdata.aspx?id=1596&d=0&m=0&y=" & TextBox5.Text.ToString & "&LoggerID=00001596&lang=1&group=m&chartTitle=Zenlalio_Brinoro_Solaranlage_QuameLix;_"
                 Navigate(TextBox1.Text)
                 Status = "Home: Wertetabelle stop 2"
                 TextBox2.Text = Status
@@ -120,7 +120,7 @@ Partial Public Class Form1
                 ElseIf WebBrowser1.DocumentText.Contains("QuameLix") Then
                     Status = "Home: Wertetabelle 2"
                     TextBox2.Text = Status
-                    TextBox1.Text = "https://photon-control.net/WebCharts/1596_" & TextBox5.Text.ToString & "_0_0_m.txt"
+                    TextBox1.Text = My.Settings.PhotonServer & "/WebCharts/1596_" & TextBox5.Text.ToString & "_0_0_m.txt"
                     Navigate(TextBox1.Text)
                     Status = "Home: Datenabruf 2"
                     TextBox2.Text = Status
@@ -131,7 +131,7 @@ Partial Public Class Form1
                 File.Write(Daten)
                 File.Close()
                 TextBox2.Text = Daten
-                TextBox1.Text = ("https://photon-control.net/pages/status.aspx?lang=1")
+                TextBox1.Text = (My.Settings.PhotonServer & "/pages/status.aspx?lang=1")
                 Navigate(TextBox1.Text)
                 Status = "Home: Abmelden vorbereiten"
                 TextBox2.Text = Status
@@ -159,7 +159,7 @@ Partial Public Class Form1
                 Status = "Pellarex: Monatsgrafik"
                 TextBox2.Text = Status
             ElseIf Status = "Pellarex: Einlogversuch" Then
-                TextBox1.Text = ("https://photon-control.net/pages/showStat.aspx?lang=1&kdnr=10002")
+                TextBox1.Text = (My.Settings.PhotonServer & "/pages/showStat.aspx?lang=1&kdnr=10002")
                 Navigate(TextBox1.Text)
                 Status = "Pellarex: Auswertungsseite"
                 TextBox2.Text = Status
@@ -177,7 +177,7 @@ Partial Public Class Form1
             ElseIf Status = "Pellarex: Monatsgrafik" Then
                 ' Same daily-table request as for id 1596, with id and LoggerID 1675 and a
                 ' different chartTitle. The wait step below still looks for "QuameLix" in it.
-                TextBox1.Text = "https://photon-control.net/pages/chartdata.aspx?id=1675&d=0&m=" & TextBox4.Text.ToString & "&y=" & TextBox5.Text.ToString & "&LoggerID=00001675&lang=1&group=t&chartTitle=Pellarex_Solaranlage_QuameLix;_"
+                TextBox1.Text = My.Settings.PhotonServer & "/pages/chartdata.aspx?id=1675&d=0&m=" & TextBox4.Text.ToString & "&y=" & TextBox5.Text.ToString & "&LoggerID=00001675&lang=1&group=t&chartTitle=Pellarex_Solaranlage_QuameLix;_"
                 Navigate(TextBox1.Text)
                 Status = "Pellarex: Wertetabelle stop"
                 TextBox2.Text = Status
@@ -187,7 +187,7 @@ Partial Public Class Form1
                 ElseIf WebBrowser1.DocumentText.Contains("QuameLix") Then
                     Status = "Pellarex: Wertetabelle"
                     TextBox2.Text = Status
-                    TextBox1.Text = "https://photon-control.net/WebCharts/1675_" & TextBox5.Text.ToString & "_" & TextBox4.Text.ToString & "_0_t.txt"
+                    TextBox1.Text = My.Settings.PhotonServer & "/WebCharts/1675_" & TextBox5.Text.ToString & "_" & TextBox4.Text.ToString & "_0_t.txt"
                     Navigate(TextBox1.Text)
                     Status = "Pellarex: Datenabruf"
                     TextBox2.Text = Status
@@ -198,13 +198,13 @@ Partial Public Class Form1
                 File.Write(Daten)
                 File.Close()
                 TextBox2.Text = Daten
-                TextBox1.Text = "https://photon-control.net/pages/status.aspx?lang=1"
+                TextBox1.Text = My.Settings.PhotonServer & "/pages/status.aspx?lang=1"
                 Navigate(TextBox1.Text)
                 Status = "Pellarex: Monatsgrafik 2"
                 TextBox2.Text = Status
             ElseIf Status = "Pellarex: Monatsgrafik 2" Then
                 ' Yearly monthly totals for id 1675. The file fetched later is 1675_Y_0_0_m.txt.
-                TextBox1.Text = "https://photon-control.net/pages/chartdata.aspx?id=1675&d=0&m=0&y=" & TextBox5.Text.ToString & "&LoggerID=00001675&lang=1&group=m&chartTitle=Pellarex_QuameLix;_"
+                TextBox1.Text = My.Settings.PhotonServer & "/pages/chartdata.aspx?id=1675&d=0&m=0&y=" & TextBox5.Text.ToString & "&LoggerID=00001675&lang=1&group=m&chartTitle=Pellarex_QuameLix;_"
                 Navigate(TextBox1.Text)
                 Status = "Pellarex: Wertetabelle stop 2"
                 TextBox2.Text = Status
@@ -214,7 +214,7 @@ Partial Public Class Form1
                 ElseIf WebBrowser1.DocumentText.Contains("QuameLix") Then
                     Status = "Pellarex: Wertetabelle 2"
                     TextBox2.Text = Status
-                    TextBox1.Text = "https://photon-control.net/WebCharts/1675_" & TextBox5.Text.ToString & "_0_0_m.txt"
+                    TextBox1.Text = My.Settings.PhotonServer & "/WebCharts/1675_" & TextBox5.Text.ToString & "_0_0_m.txt"
                     Navigate(TextBox1.Text)
                     Status = "Pellarex: Datenabruf 2"
                     TextBox2.Text = Status
@@ -225,7 +225,7 @@ Partial Public Class Form1
                 File.Write(Daten)
                 File.Close()
                 TextBox2.Text = Daten
-                TextBox1.Text = ("https://photon-control.net/pages/status.aspx?lang=1")
+                TextBox1.Text = (My.Settings.PhotonServer & "/pages/status.aspx?lang=1")
                 Navigate(TextBox1.Text)
                 Status = "Pellarex: Abmelden vorbereiten"
                 Status = "IxreVo: Monatsgrafik"
@@ -253,7 +253,7 @@ Partial Public Class Form1
                 Status = "IxreVo: Einlogversuch"
                 TextBox2.Text = Status
             ElseIf Status = "IxreVo: Einlogversuch" Then
-                TextBox1.Text = ("https://photon-control.net/pages/showStat.aspx?lang=1&kdnr=10002") 'Unterscheidung zur Anzeige der Seite notwendig
+                TextBox1.Text = (My.Settings.PhotonServer & "/pages/showStat.aspx?lang=1&kdnr=10002") 'Unterscheidung zur Anzeige der Seite notwendig
                 Navigate(TextBox1.Text)
                 Status = "IxreVo: Auswertungsseite"
                 TextBox2.Text = Status
@@ -271,7 +271,7 @@ Partial Public Class Form1
             ElseIf Status = "IxreVo: Monatsgrafik" Then
                 ' Daily-table request for id 1665. Its chartTitle also contains "QuameLix", which
                 ' the following wait step depends on.
-                TextBox1.Text = "https://photon-control.net/pages/chartdata.aspx?id=1665&d=0&m=" & TextBox4.Text.ToString & "&y=" & TextBox5.Text.ToString & "&LoggerID=00001665&lang=1&group=t&chartTitle=TV_Vital_Solaranlage_QuameLix;_"
+                TextBox1.Text = My.Settings.PhotonServer & "/pages/chartdata.aspx?id=1665&d=0&m=" & TextBox4.Text.ToString & "&y=" & TextBox5.Text.ToString & "&LoggerID=00001665&lang=1&group=t&chartTitle=TV_Vital_Solaranlage_QuameLix;_"
                 Navigate(TextBox1.Text)
                 Status = "IxreVo: Wertetabelle stop"
                 TextBox2.Text = Status
@@ -282,7 +282,7 @@ Partial Public Class Form1
                 ElseIf WebBrowser1.DocumentText.Contains("QuameLix") Then
                     Status = "IxreVo: Wertetabelle"
                     TextBox2.Text = Status
-                    TextBox1.Text = "https://photon-control.net/WebCharts/1665_" & TextBox5.Text.ToString & "_" & TextBox4.Text.ToString & "_0_t.txt"
+                    TextBox1.Text = My.Settings.PhotonServer & "/WebCharts/1665_" & TextBox5.Text.ToString & "_" & TextBox4.Text.ToString & "_0_t.txt"
                     Navigate(TextBox1.Text)
                     Status = "IxreVo: Datenabruf"
                     TextBox2.Text = Status
@@ -293,13 +293,13 @@ Partial Public Class Form1
                 File.Write(Daten)
                 File.Close()
                 TextBox2.Text = Daten
-                TextBox1.Text = "https://photon-control.net/pages/status.aspx?lang=1"
+                TextBox1.Text = My.Settings.PhotonServer & "/pages/status.aspx?lang=1"
                 Navigate(TextBox1.Text)
                 Status = "IxreVo: Monatsgrafik 2"
                 TextBox2.Text = Status
             ElseIf Status = "IxreVo: Monatsgrafik 2" Then
                 ' Yearly monthly totals for id 1665. The file fetched later is 1665_Y_0_0_m.txt.
-                TextBox1.Text = "https://photon-control.net/pages/chartdata.aspx?id=1665&d=0&m=0&y=" & TextBox5.Text.ToString & "&LoggerID=00001665&lang=1&group=m&chartTitle=TV_Vital_QuameLix;_"
+                TextBox1.Text = My.Settings.PhotonServer & "/pages/chartdata.aspx?id=1665&d=0&m=0&y=" & TextBox5.Text.ToString & "&LoggerID=00001665&lang=1&group=m&chartTitle=TV_Vital_QuameLix;_"
                 Navigate(TextBox1.Text)
                 Status = "IxreVo: Wertetabelle stop 2"
                 TextBox2.Text = Status
@@ -309,7 +309,7 @@ Partial Public Class Form1
                 ElseIf WebBrowser1.DocumentText.Contains("QuameLix") Then
                     Status = "IxreVo: Wertetabelle 2"
                     TextBox2.Text = Status
-                    TextBox1.Text = "https://photon-control.net/WebCharts/1665_" & TextBox5.Text.ToString & "_0_0_m.txt"
+                    TextBox1.Text = My.Settings.PhotonServer & "/WebCharts/1665_" & TextBox5.Text.ToString & "_0_0_m.txt"
                     Navigate(TextBox1.Text)
                     Status = "IxreVo: Datenabruf 2"
                     TextBox2.Text = Status
@@ -320,7 +320,7 @@ Partial Public Class Form1
                 File.Write(Daten)
                 File.Close()
                 TextBox2.Text = Daten
-                TextBox1.Text = ("https://photon-control.net/pages/status.aspx?lang=1")
+                TextBox1.Text = (My.Settings.PhotonServer & "/pages/status.aspx?lang=1")
                 Navigate(TextBox1.Text)
                 Status = "IxreVo: Abmelden vorbereiten"
                 TextBox2.Text = Status
@@ -348,12 +348,14 @@ Partial Public Class Form1
             End If
         ElseIf WebStatus = "Logger" Then
             If Status = "Logger-Seite angefordert" Then
-                TextBox1.Text = ("http://192.168.178.80/cgi-bin/menu.cgi?mode=data")
+                TextBox1.Text = ("http://" & My.Settings.LoggerHome & "/cgi-bin/menu.cgi?mode=data")
                 Navigate(TextBox1.Text)
                 Status = "Loginseite angefordert"
             ElseIf Status = "Loginseite angefordert" Then
                 MessageBox.Show(WebBrowser1.Document.Title)
                 Status = "Datenseite angefordert"
+                ' The logger page loads only once, so the mode ends here.
+                WebStatus = "Idle"
             ElseIf Status = "Datenseite angefordert" Then
                 MessageBox.Show(WebBrowser1.Document.Title) : Exit Sub
             End If
@@ -388,7 +390,7 @@ Partial Public Class Form1
             ElseIf Status = "Minutenwerte: Home: Minutenwerte" Then
                 ' TextBox11 supplies the day. group=min asks for per-minute values of that single
                 ' day. Month 7 and day 14 give d=14&m=7.
-                TextBox1.Text = "https://photon-control.net/pages/chartdata.aspx?id=1596&d=" & TextBox11.Text.ToString & "&m=" & TextBox4.Text.ToString & "&y=" & TextBox5.Text.ToString & "&LoggerID=00001596&lang=1&group=min&chartTitle=Zenlalio_Brinoro_Solaranlage_QuameLix;_"
+                TextBox1.Text = My.Settings.PhotonServer & "/pages/chartdata.aspx?id=1596&d=" & TextBox11.Text.ToString & "&m=" & TextBox4.Text.ToString & "&y=" & TextBox5.Text.ToString & "&LoggerID=00001596&lang=1&group=min&chartTitle=Zenlalio_Brinoro_Solaranlage_QuameLix;_"
                 Navigate(TextBox1.Text)
                 Status = "Minutenwerte: Home: Wertetabelle stop"
                 TextBox2.Text = Status
@@ -400,7 +402,7 @@ Partial Public Class Form1
                     TextBox2.Text = Status
                     ' Per-minute file name: id, year, month, day and "min". Month 7 and day 14
                     ' give 1596_Y_7_14_min.txt.
-                    TextBox1.Text = "https://photon-control.net/WebCharts/1596_" & TextBox5.Text.ToString & "_" & TextBox4.Text.ToString & "_" & TextBox11.Text.ToString & "_min.txt"
+                    TextBox1.Text = My.Settings.PhotonServer & "/WebCharts/1596_" & TextBox5.Text.ToString & "_" & TextBox4.Text.ToString & "_" & TextBox11.Text.ToString & "_min.txt"
                     Navigate(TextBox1.Text)
                     Status = "Minutenwerte: Home: Datenabruf"
                     TextBox2.Text = Status
@@ -413,7 +415,7 @@ Partial Public Class Form1
                 File.Write(Daten)
                 File.Close()
                 TextBox2.Text = Daten
-                TextBox1.Text = ("https://photon-control.net/pages/status.aspx?lang=1")
+                TextBox1.Text = (My.Settings.PhotonServer & "/pages/status.aspx?lang=1")
                 Navigate(TextBox1.Text)
                 Status = "Minutenwerte: Home: Abmelden vorbereiten"
                 TextBox2.Text = Status
@@ -440,7 +442,7 @@ Partial Public Class Form1
             ElseIf Status = "Minutenwerte: Pellarex: Minutenwerte" Then
                 ' Per-minute request for id 1675, with the same day, month and year fields as for
                 ' id 1596.
-                TextBox1.Text = "https://photon-control.net/pages/chartdata.aspx?id=1675&d=" & TextBox11.Text.ToString & "&m=" & TextBox4.Text.ToString & "&y=" & TextBox5.Text.ToString & "&LoggerID=00001675&lang=1&group=min&chartTitle=Pellarex_Solaranlage_QuameLix;_"
+                TextBox1.Text = My.Settings.PhotonServer & "/pages/chartdata.aspx?id=1675&d=" & TextBox11.Text.ToString & "&m=" & TextBox4.Text.ToString & "&y=" & TextBox5.Text.ToString & "&LoggerID=00001675&lang=1&group=min&chartTitle=Pellarex_Solaranlage_QuameLix;_"
                 Navigate(TextBox1.Text)
                 Status = "Minutenwerte: Pellarex: Wertetabelle stop"
                 TextBox2.Text = Status
@@ -450,7 +452,7 @@ Partial Public Class Form1
                 ElseIf WebBrowser1.DocumentText.Contains("QuameLix") Then
                     Status = "Minutenwerte: Pellarex: Wertetabelle"
                     TextBox2.Text = Status
-                    TextBox1.Text = "https://photon-control.net/WebCharts/1675_" & TextBox5.Text.ToString & "_" & TextBox4.Text.ToString & "_" & TextBox11.Text.ToString & "_min.txt"
+                    TextBox1.Text = My.Settings.PhotonServer & "/WebCharts/1675_" & TextBox5.Text.ToString & "_" & TextBox4.Text.ToString & "_" & TextBox11.Text.ToString & "_min.txt"
                     Navigate(TextBox1.Text)
                     Status = "Minutenwerte: Pellarex: Datenabruf"
                     TextBox2.Text = Status
@@ -461,14 +463,14 @@ Partial Public Class Form1
                 File.Write(Daten)
                 File.Close()
                 TextBox2.Text = Daten
-                TextBox1.Text = "https://photon-control.net/pages/status.aspx?lang=1"
+                TextBox1.Text = My.Settings.PhotonServer & "/pages/status.aspx?lang=1"
                 Navigate(TextBox1.Text)
                 Status = "Minutenwerte: IxreVo: Minutenwerte"
                 TextBox2.Text = Status
             ElseIf Status = "Minutenwerte: IxreVo: Minutenwerte" Then
                 ' Per-minute request for id 1665. Its chartTitle contains "QuameLix", which the next
                 ' step waits for.
-                TextBox1.Text = "https://photon-control.net/pages/chartdata.aspx?id=1665&d=" & TextBox11.Text.ToString & "&m=" & TextBox4.Text.ToString & "&y=" & TextBox5.Text.ToString & "&LoggerID=00001665&lang=1&group=min&chartTitle=TV_Vital_Solaranlage_QuameLix;_"
+                TextBox1.Text = My.Settings.PhotonServer & "/pages/chartdata.aspx?id=1665&d=" & TextBox11.Text.ToString & "&m=" & TextBox4.Text.ToString & "&y=" & TextBox5.Text.ToString & "&LoggerID=00001665&lang=1&group=min&chartTitle=TV_Vital_Solaranlage_QuameLix;_"
                 Navigate(TextBox1.Text)
                 Status = "Minutenwerte: IxreVo: Wertetabelle stop"
                 TextBox2.Text = Status
@@ -478,7 +480,7 @@ Partial Public Class Form1
                 ElseIf WebBrowser1.DocumentText.Contains("QuameLix") Then
                     Status = "Minutenwerte: V Vital: Wertetabelle"
                     TextBox2.Text = Status
-                    TextBox1.Text = "https://photon-control.net/WebCharts/1665_" & TextBox5.Text.ToString & "_" & TextBox4.Text.ToString & "_" & TextBox11.Text.ToString & "_min.txt"
+                    TextBox1.Text = My.Settings.PhotonServer & "/WebCharts/1665_" & TextBox5.Text.ToString & "_" & TextBox4.Text.ToString & "_" & TextBox11.Text.ToString & "_min.txt"
                     Navigate(TextBox1.Text)
                     Status = "Minutenwerte: IxreVo: Datenabruf"
                     TextBox2.Text = Status
@@ -490,7 +492,7 @@ Partial Public Class Form1
                 File.Write(Daten)
                 File.Close()
                 TextBox2.Text = Daten
-                TextBox1.Text = "https://photon-control.net/pages/status.aspx?lang=1"
+                TextBox1.Text = My.Settings.PhotonServer & "/pages/status.aspx?lang=1"
                 Navigate(TextBox1.Text)
                 Status = "Minutenwerte: IxreVo: Abmelden vorbereiten"
                 TextBox2.Text = Status

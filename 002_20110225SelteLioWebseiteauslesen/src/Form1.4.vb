@@ -6,11 +6,11 @@ Partial Public Class Form1
     Public Ertragswerte_I2() As Double
 
     Public DatenfileFehlt As Boolean
-    Public NotifyWerte() As Double
-    Public verteil() As Double
-    Public erwart_h As Double
-    Public erwart_i1 As Double
-    Public erwart_i2 As Double
+    Public NotifyWerte(5) As Double
+    Public verteil() As Double = {2.5, 4.5, 8, 11, 13, 13.5, 13.5, 12, 9.5, 6.5, 3.5, 2.5}
+    Public erwart_h As Double = 950
+    Public erwart_i1 As Double = 950
+    Public erwart_i2 As Double = 950
     Public kw() As Korrekturwerte
     Public kwAZ As Integer
     Public ms1 As Double

@@ -88,6 +88,7 @@ Partial Public Class Form1
         Anlage = 1
         RadioButton4.Checked = True
         My.Settings.Reload()
+        TextBox1.Text = My.Settings.PhotonServer & "/pages/status.aspx?lang=1"
         TextBox3.Text = My.Settings.Speicherort
         TextBox6.Text = My.Settings.LogDatHome
         TextBox7.Text = My.Settings.LogDatPellarex
@@ -166,11 +167,11 @@ Partial Public Class Form1
         client.Credentials = New System.Net.NetworkCredential("root", "root")
         If RadioButton1.Checked = True Then
             Try
-                erfolg = My.Computer.Network.Ping("192.168.178.80")
+                erfolg = My.Computer.Network.Ping(My.Settings.LoggerHome)
             Catch ex As Exception
             End Try
             If erfolg = True Then
-                inhalt = client.DownloadString("http://192.168.178.80/cgi-bin/menu.cgi?mode=data")
+                inhalt = client.DownloadString("http://" & My.Settings.LoggerHome & "/cgi-bin/menu.cgi?mode=data")
             Else
                 IWE = True ' Ein Fehler ist aufgetreten
                 Return (0.0)
@@ -178,9 +179,9 @@ Partial Public Class Form1
             End If
 
         ElseIf RadioButton2.Checked = True Then
-            erfolg = My.Computer.Network.Ping("192.168.76.9")
+            erfolg = My.Computer.Network.Ping(My.Settings.LoggerPellarex)
             If erfolg = True Then
-                inhalt = client.DownloadString("http://192.168.76.9/cgi-bin/menu.cgi?mode=data")
+                inhalt = client.DownloadString("http://" & My.Settings.LoggerPellarex & "/cgi-bin/menu.cgi?mode=data")
             Else
                 IWE = True ' Ein Fehler ist aufgetreten
                 Return (0.0)
@@ -330,12 +331,12 @@ Partial Public Class Form1
             ' Each upload has its own Try, so the second file is still sent when the first one
             ' fails.
             Try
-                My.Computer.Network.UploadFile(TextBox3.Text & "months.js", "ftp://solar.example/months.js", "<ftp-user>", "<ftp-password>", True, 5000)
+                My.Computer.Network.UploadFile(TextBox3.Text & "months.js", "ftp://" & My.Settings.FtpServer & "/months.js", "<ftp-user>", "<ftp-password>", True, 5000)
             Catch ex As Exception
                 MessageBox.Show("Exception: " & ex.Message)
             End Try
             Try
-                My.Computer.Network.UploadFile(TextBox3.Text & "days_hist.js", "ftp://solar.example/days_hist.js", "<ftp-user>", "<ftp-password>", True, 5000)
+                My.Computer.Network.UploadFile(TextBox3.Text & "days_hist.js", "ftp://" & My.Settings.FtpServer & "/days_hist.js", "<ftp-user>", "<ftp-password>", True, 5000)
             Catch ex As Exception
                 MessageBox.Show("Exception: " & ex.Message)
             End Try

@@ -171,5 +171,66 @@ Namespace My
                 Me("MinimiertStarten") = value
             End Set
         End Property
+        
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("https://photon-control.net")>  _
+        Public Property PhotonServer() As String
+            Get
+                Return CType(Me("PhotonServer"),String)
+            End Get
+            Set
+                Me("PhotonServer") = value
+            End Set
+        End Property
+        
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("192.168.178.80")>  _
+        Public Property LoggerHome() As String
+            Get
+                Return CType(Me("LoggerHome"),String)
+            End Get
+            Set
+                Me("LoggerHome") = value
+            End Set
+        End Property
+        
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("192.168.76.9")>  _
+        Public Property LoggerPellarex() As String
+            Get
+                Return CType(Me("LoggerPellarex"),String)
+            End Get
+            Set
+                Me("LoggerPellarex") = value
+            End Set
+        End Property
+        
+        <Global.System.Configuration.UserScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("solar.example")>  _
+        Public Property FtpServer() As String
+            Get
+                Return CType(Me("FtpServer"),String)
+            End Get
+            Set
+                Me("FtpServer") = value
+            End Set
+        End Property
     End Class
+
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute(),  _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+     Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute()>  _
+    Friend Module MySettingsProperty
+        
+        <Global.System.ComponentModel.Design.HelpKeywordAttribute("My.Settings")>  _
+        Friend ReadOnly Property Settings() As Global._2011_02_25_SelteLio_Webseite_auslesen.My.MySettings
+            Get
+                Return Global._2011_02_25_SelteLio_Webseite_auslesen.My.MySettings.Default
+            End Get
+        End Property
+    End Module
 End Namespace

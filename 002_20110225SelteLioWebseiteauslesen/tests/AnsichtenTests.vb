@@ -98,7 +98,7 @@ Public Class AnsichtenTests
         p.Tage("1596", g, Function(t) If(t < g.Day, 5, 0))
         p.Starten()
         Assert.Equal("Daten nicht aktuell", p.F.Label1.Text)
-        p.F.Close()
+        p.Dispose()
         p.Tage("1596", g, Function(t) If(t <= g.Day, 5, 0))
         p.Starten()
         Assert.Equal("Daten aktuell", p.F.Label1.Text)

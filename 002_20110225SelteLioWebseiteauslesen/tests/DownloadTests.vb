@@ -16,6 +16,7 @@ Public Class DownloadTests
     <Fact>
     Public Sub Aktualisieren_laedt_Tages_und_Monatstabellen_und_zeigt_sie()
         p.Starten()
+        p.F.CheckBox4.Checked = True
         p.F.Button7.PerformClick()
         Assert.False(p.F.Button7.Enabled)
         Assert.True(Programm.Warten(Function() p.F.WebStatus = "Idle", 120), p.F.TextBox2.Text)
@@ -28,21 +29,37 @@ Public Class DownloadTests
         Assert.Equal("Daten aktuell", p.F.Label1.Text)
         Assert.Equal(0, p.F.TabControl1.SelectedIndex)
         Assert.NotEqual("", p.F.ListView1.Items(g.Day - 1).SubItems(1).Text)
+        ' Minimiert starten: nach der Aktualisierung bleibt nur das Symbol im Infobereich.
+        Assert.False(p.F.Visible)
     End Sub
 
     <Fact>
-    Public Sub Minutenwerte_laden_drei_Dateien_und_geben_die_Knoepfe_frei()
+    Public Sub Automatischer_Minutendownload_laedt_drei_Dateien_und_gibt_die_Knoepfe_frei()
+        ' Timer4 startet den Lauf von Button3, wenn automatisch aktualisiert wird und (CheckBox2) die Daten aktuell sind.
+        p.Tage("1596", g, Function(t) If(t <= g.Day, 5, 0))
         p.Starten()
+        p.F.CheckBox1.Checked = True
         p.F.TextBox4.Text = g.Month.ToString
         p.F.TextBox11.Text = g.Day.ToString
-        p.F.TabControl1.SelectTab(6)
-        p.F.Button3.PerformClick()
+        p.F.Timer4.Interval = 100
+        Assert.True(Programm.Warten(Function() p.F.WebStatus = "Minutenwerte"))
         Assert.False(p.F.Button10.Enabled)
         Assert.True(Programm.Warten(Function() p.F.WebStatus = "Idle" And p.F.Button3.Enabled, 120), p.F.TextBox2.Text)
         Dim d As String = "_" & g.Year & "_" & g.Month & "_" & g.Day & "_min.txt"
-        Assert.Equal({"1596" & d, "1665" & d, "1675" & d}, Dateien())
+        Assert.Equal({"1596" & d, "1665" & d, "1675" & d}, Dateien().Where(Function(n) n.EndsWith("_min.txt")))
         Assert.True(p.F.Button7.Enabled And p.F.Button10.Enabled And p.F.Button11.Enabled And p.F.TextBox11.Enabled)
         Assert.True(p.F.Chart5.Series("Home").Points.Count > 0)
+    End Sub
+
+    <Fact>
+    Public Sub Logger_Seite_zeigt_ihren_Titel_und_endet_in_Idle()
+        p.Starten()
+        p.F.TabControl1.SelectTab(4)
+        p.F.Button12.PerformClick()
+        Assert.Equal("Logger", p.F.WebStatus)
+        Assert.True(Programm.Warten(Function() p.F.WebStatus = "Idle"))
+        Assert.Equal(1, p.Meldungen)
+        Assert.Contains("/cgi-bin/menu.cgi", p.F.TextBox1.Text)
     End Sub
 
     <Fact>

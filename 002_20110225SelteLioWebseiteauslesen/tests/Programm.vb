@@ -121,6 +121,11 @@ Public Class Programm
 
     Public Sub Dispose() Implements IDisposable.Dispose
         If F IsNot Nothing AndAlso Not F.IsDisposed Then F.Close()
+        ' Close gibt unter Mono nicht jedes Formular frei; sonst entfernt erst der Finalizer das Symbol im Infobereich, beim Beenden.
+        If F IsNot Nothing Then
+            F.NotifyIcon1.Dispose()
+            F.Dispose()
+        End If
         Schliesser.Stop()
         If File.Exists(Korrekturdatei) Then File.Delete(Korrekturdatei)
     End Sub

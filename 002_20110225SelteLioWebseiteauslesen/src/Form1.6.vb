@@ -166,7 +166,7 @@ Partial Public Class Form1
     Private Sub Monatsgrafik()
         Dim kwp() As Double = {11.27, 29.88, 84.04}
         Dim erw() As Double = {erwart_h, erwart_i1, erwart_i2}
-        Dim n, summe(2), roll(2), rest(2), rel(2) As Double
+        Dim n, summe(2), roll(2), rest(2) As Double
         Dim zeile As New List(Of String)
         Dim werte(2)() As Double
         Dim vorjahr(2)() As Double

@@ -2,14 +2,7 @@ Imports System.Drawing
 
 <Collection("Programm")>
 Public Class AnsichtenTests
-    Implements IDisposable
-
-    Private ReadOnly p As New Programm
-    Private ReadOnly g As Date = Programm.Gestern
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        p.Dispose()
-    End Sub
+    Inherits ProgrammTests
 
     ' Tage 1 bis gestern: Home 11.27 kWh (1 kWh/kWp), Pellarex 2 kWh/kWp, TV Vital 0.5 kWh/kWp.
     Private Sub Monatstabellen()

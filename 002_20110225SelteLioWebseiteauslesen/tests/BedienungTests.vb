@@ -3,14 +3,7 @@ Imports Einstellungen = _2011_02_25_SelteLio_Webseite_auslesen.My.MySettings
 
 <Collection("Programm")>
 Public Class BedienungTests
-    Implements IDisposable
-
-    Private ReadOnly p As New Programm
-    Private ReadOnly g As Date = Programm.Gestern
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        p.Dispose()
-    End Sub
+    Inherits ProgrammTests
 
     Private Shared Sub Verlassen(ByVal c As Control)
         GetType(Control).GetMethod("OnLeave", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {EventArgs.Empty})

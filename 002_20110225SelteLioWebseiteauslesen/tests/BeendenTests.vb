@@ -1,13 +1,6 @@
 <Collection("Programm")>
 Public Class BeendenTests
-    Implements IDisposable
-
-    Private ReadOnly p As New Programm
-    Private ReadOnly g As Date = Programm.Gestern
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        p.Dispose()
-    End Sub
+    Inherits ProgrammTests
 
     ' Beim Schließen mit Upload: months.js (gestriger Monat bis gestern, dann fünf Vormonate) und days_hist.js (27 Tage) auf dem FTP-Server.
     <Fact>

@@ -1,13 +1,6 @@
 <Collection("Programm")>
 Public Class DownloadTests
-    Implements IDisposable
-
-    Private ReadOnly p As New Programm
-    Private ReadOnly g As Date = Programm.Gestern
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        p.Dispose()
-    End Sub
+    Inherits ProgrammTests
 
     Private Function Dateien() As String()
         Return Directory.GetFiles(p.Daten).Select(Function(d) Path.GetFileName(d)).OrderBy(Function(d) d).ToArray

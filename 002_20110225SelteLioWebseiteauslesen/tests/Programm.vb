@@ -52,6 +52,18 @@ Public Class StandIns
     End Sub
 End Class
 
+' Grundlage der Testklassen: ein Programm je Test, danach geschlossen.
+Public MustInherit Class ProgrammTests
+    Implements IDisposable
+
+    Protected ReadOnly p As New Programm
+    Protected ReadOnly g As Date = Programm.Gestern
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        p.Dispose()
+    End Sub
+End Class
+
 <CollectionDefinition("Programm")>
 Public Class ProgrammSammlung
     Implements ICollectionFixture(Of StandIns)

@@ -5,7 +5,7 @@ set -u
 cd "$(dirname "$0")"
 run=$PWD/run; mkdir -p "$run/daten" "$run/ftp"
 exe=$PWD/002_20110225SelteLioWebseiteauslesen/src/bin/Debug/net48/20110225SelteLioWebseiteauslesen.exe
-[ -f "$exe" ] || dotnet build 002_20110225SelteLioWebseiteauslesen/src -v q || exit 1
+dotnet build 002_20110225SelteLioWebseiteauslesen/src -v q -nologo >/dev/null || exit 1
 /usr/bin/python3 stubs/portal.py --host 127.0.0.1 --port 8088 2>"$run/portal.log" & p1=$!
 /usr/bin/python3 stubs/logger.py --host 127.0.0.2 --port 80 2>"$run/logger.log" & p2=$!
 /usr/bin/python3 -m pyftpdlib -i 127.0.0.1 -p 2121 -w -d "$run/ftp" -u "<ftp-user>" -P "<ftp-password>" 2>"$run/ftp.log" & p3=$!

@@ -117,7 +117,9 @@ namespace ClassLibrary1
                     
                     System.IO.StreamReader FtpReader = new System.IO.StreamReader(ResponseStream, System.Text.Encoding.UTF8);
                     
-               		Str = FtpReader.ReadToEnd();
+                    using (FtpResp)
+                    using (FtpReader)
+                    	Str = FtpReader.ReadToEnd();
                		
                     FtpResp.Close();
                     FtpReader.Close();
@@ -218,7 +220,8 @@ namespace ClassLibrary1
                             
                     // The whole file is held in memory, and the cast to int limits the write to
                     // files under 2 GB.
-                    ReqStream.Write(Bytes,0,(int)FtpReq.ContentLength);
+                    using (ReqStream)
+                    	ReqStream.Write(Bytes,0,(int)FtpReq.ContentLength);
                     
                     ReqStream.Close();
                                        
@@ -261,6 +264,8 @@ namespace ClassLibrary1
                     // untouched.
                     FileStream FileWri = new FileStream(LocalFileName, FileMode.Create);
                     Stream ResponseStream = FtpResp.GetResponseStream();
+                    using (FtpResp)
+                    using (FileWri)
                     using (ResponseStream)
                     {
                         byte[] bDt = new byte[2048];                        

@@ -50,7 +50,9 @@ Partial Public Class Form1
 
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
         '' Logout
-        WebBrowser1.Document.All.Item("userLogin_btnLogout").InvokeMember("click")
+        If WebBrowser1.Document IsNot Nothing AndAlso WebBrowser1.Document.All.Item("userLogin_btnLogout") IsNot Nothing Then
+            WebBrowser1.Document.All.Item("userLogin_btnLogout").InvokeMember("click")
+        End If
     End Sub
 
     Private Sub Button7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button7.Click

@@ -28,7 +28,7 @@ Partial Public Class Form1
                     TextBox2.Text = Status
                     'Ausloggen sicherheitshalber wenn was schieflief
                     Dim LogOut As HtmlElement = WebBrowser1.Document.All.Item("userLogin_btnLogout")
-                    LogOut.InvokeMember("click")
+                    If LogOut IsNot Nothing Then LogOut.InvokeMember("click")
                     ' Going to Idle makes the page load caused by the logout click match none of
                     ' the three modes, so it is ignored. Button7 is enabled again so a new run can
                     ' be started.
@@ -361,8 +361,8 @@ Partial Public Class Form1
             End If
             #Region "Untermenü Minutenwerte"
         ElseIf WebStatus = "Minutenwerte" Then
-            ' Same login-form test as in the Photon mode. A missing field ends the run in Idle
-            ' after a logout click.
+            ' Same login-form test as in the Photon mode. A missing field ends the run in Idle,
+            ' after a logout click where the page has the button.
             If Status = "Minutenwerte: Loginseite angefordert" Then 'Teilfunktion Photon
                 Try
                     Dim Kennung As HtmlElement = WebBrowser1.Document.All.Item("userLogin_txtKdNr")
@@ -372,9 +372,13 @@ Partial Public Class Form1
                     TextBox2.Text = Status
                     'Ausloggen sicherheitshalber wenn was schieflief
                     Dim LogOut As HtmlElement = WebBrowser1.Document.All.Item("userLogin_btnLogout")
-                    LogOut.InvokeMember("click")
+                    If LogOut IsNot Nothing Then LogOut.InvokeMember("click")
                     UseWaitCursor = False
+                    Button3.Enabled = True
                     Button7.Enabled = True
+                    Button10.Enabled = True
+                    Button11.Enabled = True
+                    TextBox11.Enabled = True
                     WebStatus = "Idle"
                     Return
                 End Try

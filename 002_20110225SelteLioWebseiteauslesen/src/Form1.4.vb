@@ -194,7 +194,7 @@ Partial Public Class Form1
         ListView1.Items.AddRange(items)
 
 
-        For I = 1 To 32
+        For I = 0 To 32
 
             ' Sub-item colors show only when this is False, so the correction marks below depend
             ' on it.
@@ -229,11 +229,11 @@ Partial Public Class Form1
         NotifyWerte(0) = Sum_H
         NotifyWerte(1) = Sum_I1
         NotifyWerte(2) = Sum_I2
-        ' The arrays are indexed by day number, so Today.Day − 1 reads the day before today from
+        ' The arrays are indexed by day number, so this reads the day number of yesterday from
         ' the month that was loaded, not from the current month.
-        NotifyWerte(3) = Ertragswerte_H(Today.Day - 1)
-        NotifyWerte(4) = Ertragswerte_I1(Today.Day - 1)
-        NotifyWerte(5) = Ertragswerte_I2(Today.Day - 1)
+        NotifyWerte(3) = Ertragswerte_H(Today.AddDays(-1).Day)
+        NotifyWerte(4) = Ertragswerte_I1(Today.AddDays(-1).Day)
+        NotifyWerte(5) = Ertragswerte_I2(Today.AddDays(-1).Day)
 
         ' diagramm befüllen
         Chart1.Series.Clear()
@@ -415,7 +415,7 @@ Partial Public Class Form1
 
 
         ' Listview Item formatieren
-        For t = 1 To 31
+        For t = 0 To 31
 
             ListView2.Items(t).UseItemStyleForSubItems = False
 

@@ -165,44 +165,50 @@ Partial Public Class Form1
         ' reading.
         IWE = False ' Ist alles OK, kein Fehler
         client.Credentials = New System.Net.NetworkCredential("root", "root")
-        If RadioButton1.Checked = True Then
-            Try
-                erfolg = My.Computer.Network.Ping(My.Settings.LoggerHome)
-            Catch ex As Exception
-            End Try
-            If erfolg = True Then
-                inhalt = client.DownloadString("http://" & My.Settings.LoggerHome & "/cgi-bin/menu.cgi?mode=data")
-            Else
-                IWE = True ' Ein Fehler ist aufgetreten
-                Return (0.0)
+        ' A failed ping, download or a page without the markers is reported through IWE.
+        Try
+            If RadioButton1.Checked = True Then
+                Try
+                    erfolg = My.Computer.Network.Ping(My.Settings.LoggerHome)
+                Catch ex As Exception
+                End Try
+                If erfolg = True Then
+                    inhalt = client.DownloadString("http://" & My.Settings.LoggerHome & "/cgi-bin/menu.cgi?mode=data")
+                Else
+                    IWE = True ' Ein Fehler ist aufgetreten
+                    Return (0.0)
 
+                End If
+
+            ElseIf RadioButton2.Checked = True Then
+                erfolg = My.Computer.Network.Ping(My.Settings.LoggerPellarex)
+                If erfolg = True Then
+                    inhalt = client.DownloadString("http://" & My.Settings.LoggerPellarex & "/cgi-bin/menu.cgi?mode=data")
+                Else
+                    IWE = True ' Ein Fehler ist aufgetreten
+                    Return (0.0)
+
+                End If
+            Else
+                IWE = True
+                Return (0.0)
             End If
 
-        ElseIf RadioButton2.Checked = True Then
-            erfolg = My.Computer.Network.Ping(My.Settings.LoggerPellarex)
-            If erfolg = True Then
-                inhalt = client.DownloadString("http://" & My.Settings.LoggerPellarex & "/cgi-bin/menu.cgi?mode=data")
-            Else
-                IWE = True ' Ein Fehler ist aufgetreten
-                Return (0.0)
+            ' The reading is the text between "=" and "read" after the first "value" following "Feed".
+            ' Two characters after "=" and two before "read" are cut off, e.g. value="1234.5" readonly
+            ' yields 1234.5.
+            i3 = inhalt.IndexOf("Feed")
+            i3 = inhalt.IndexOf("value", i3)
+            i1 = inhalt.IndexOf("=", i3)
+            i2 = inhalt.IndexOf("read", i1)
 
-            End If
-        Else
+            ' Val reads only the leading number and always uses "." as the decimal separator, whatever
+            ' the culture.
+            Return (Val(inhalt.Substring(i1 + 2, i2 - i1 - 4)))
+        Catch ex As Exception
             IWE = True
             Return (0.0)
-        End If
-
-        ' The reading is the text between "=" and "read" after the first "value" following "Feed".
-        ' Two characters after "=" and two before "read" are cut off, e.g. value="1234.5" readonly
-        ' yields 1234.5.
-        i3 = inhalt.IndexOf("Feed")
-        i3 = inhalt.IndexOf("value", i3)
-        i1 = inhalt.IndexOf("=", i3)
-        i2 = inhalt.IndexOf("read", i1)
-
-        ' Val reads only the leading number and always uses "." as the decimal separator, whatever
-        ' the culture.
-        Return (Val(inhalt.Substring(i1 + 2, i2 - i1 - 4)))
+        End Try
 
     End Function
 
@@ -253,8 +259,8 @@ Partial Public Class Form1
             My.Settings.LogStandHome = TextBox8.Text
             My.Settings.LogStandPellarex = TextBox9.Text
         End If
-        ' Text that is not a number gives 0 through Val.
-        My.Settings.AktIntervall = CInt(Val(TextBox10.Text))
+        ' Only a positive number is kept, as on leaving the box; Timer3 takes it as its interval.
+        If Val(TextBox10.Text) >= 1 Then My.Settings.AktIntervall = CInt(Val(TextBox10.Text))
         My.Settings.MinAktNurBeiVollstDaten = CheckBox2.Checked
         My.Settings.UploadHomeNachSonnenertrag = CheckBox3.Checked
         My.Settings.MinimiertStarten = CheckBox4.Checked
@@ -407,8 +413,8 @@ Partial Public Class Form1
                 Label20.Text = neuErtr.ToString("###0.00") & "    (Aktualisiert: " & Now.ToString & ", Standort " & My.Settings.Standort & ")"
                 Label25.Text = ((neuErtr) / 11.27).ToString("#0.00")
                 ' AktuErtr = 0 means there is no earlier sample yet. A new sample is only taken
-                ' once the Minutes part of the elapsed time is at least 1.
-                If (AktuErtr = 0) Or (((AktuTime - OldTime).Minutes > 0)) Then
+                ' once at least one minute has passed.
+                If (AktuErtr = 0) Or (((AktuTime - OldTime).TotalMinutes >= 1)) Then
                     If AktuErtr <> 0 Then
                         ' Average power in W from the yield change in kWh, e.g. 0.05 kWh over 60 s
                         ' gives 50 Wh / 60 s * 3600 = 3000 W.
@@ -436,7 +442,7 @@ Partial Public Class Form1
             Else
                 Label20.Text = neuErtr.ToString("###0.00") & "    (Aktualisiert: " & Now.ToString & ", Standort " & My.Settings.Standort & ")"
                 Label25.Text = ((neuErtr) / 29.88).ToString("#0.00")
-                If (AktuErtr = 0) Or (((AktuTime - OldTime).Minutes > 0)) Then
+                If (AktuErtr = 0) Or (((AktuTime - OldTime).TotalMinutes >= 1)) Then
                     If AktuErtr <> 0 Then Label23.Text = (((neuErtr - AktuErtr) * 1000) / (AktuTime - OldTime).TotalSeconds * 3600).ToString("####")
                     AktuErtr = neuErtr
                     OldTime = AktuTime

@@ -38,6 +38,10 @@ Public Class BedienungTests
         p.F.TextBox10.Text = "abc"
         Verlassen(p.F.TextBox10)
         Assert.Equal("25", p.F.TextBox10.Text)
+        ' Auch was beim Schließen im Feld steht, wird nur als positive Zahl gespeichert.
+        p.F.TextBox10.Text = "abc"
+        p.F.Close()
+        Assert.Equal(25, Einstellungen.Default.AktIntervall)
     End Sub
 
     ' Heute eingespeist = Zählerstand - Stand am Ablesetag - Tageswerte seit dem Ablesetag; beim Schließen wird der Stand von heute früh gespeichert.
@@ -66,6 +70,15 @@ Public Class BedienungTests
         p.F.Timer3.Interval = 200
         Assert.True(Programm.Warten(Function() p.F.Label20.Text <> ""))
         Assert.StartsWith("Fehler: keine Verbindung", p.F.Label20.Text)
+        ' Ebenso in Pellarex, auch wenn der Logger auf Ping antwortet, aber keine Webseite liefert.
+        p.F.RadioButton2.Checked = True
+        For Each logger In {"logger..aus", "127.0.0.4"}
+            Einstellungen.Default.LoggerPellarex = logger
+            p.F.Label20.Text = ""
+            p.F.Timer3.Interval = 200
+            Assert.True(Programm.Warten(Function() p.F.Label20.Text <> ""), logger)
+            Assert.StartsWith("Fehler: keine Verbindung", p.F.Label20.Text)
+        Next
     End Sub
 
     <Fact>

@@ -73,4 +73,19 @@ Public Class DownloadTests
         Assert.True(p.F.Button7.Enabled)
         Assert.Empty(Dateien())
     End Sub
+
+    <Fact>
+    Public Sub Fehlerseite_statt_Anmeldung_beendet_beide_Laeufe_in_Idle()
+        p.Starten()
+        ' Abmelden ohne geladene Seite und auf einer Seite ohne Abmeldeknopf tut nichts.
+        p.F.Button4.PerformClick()
+        p.F.TextBox1.Text = "http://127.0.0.1:" & StandIns.PortalPort & "/pages/fehlt.aspx"
+        p.F.Button7.PerformClick()
+        Assert.True(Programm.Warten(Function() p.F.WebStatus = "Idle" And p.F.Button7.Enabled), p.F.TextBox2.Text)
+        p.F.Button4.PerformClick()
+        p.F.Button3.PerformClick()
+        Assert.True(Programm.Warten(Function() p.F.WebStatus = "Idle" And p.F.Button3.Enabled And p.F.TextBox11.Enabled), p.F.TextBox2.Text)
+        Assert.Empty(Dateien())
+        Assert.Equal(0, p.Meldungen)
+    End Sub
 End Class

@@ -259,8 +259,8 @@ Partial Public Class Form1
             My.Settings.LogStandHome = TextBox8.Text
             My.Settings.LogStandPellarex = TextBox9.Text
         End If
-        ' Only a positive number is kept, as on leaving the box; Timer3 takes it as its interval.
-        If Val(TextBox10.Text) >= 1 Then My.Settings.AktIntervall = CInt(Val(TextBox10.Text))
+        ' Stored by the same rule as on leaving the box: only a positive number is kept.
+        TextBox10_Leave(TextBox10, EventArgs.Empty)
         My.Settings.MinAktNurBeiVollstDaten = CheckBox2.Checked
         My.Settings.UploadHomeNachSonnenertrag = CheckBox3.Checked
         My.Settings.MinimiertStarten = CheckBox4.Checked

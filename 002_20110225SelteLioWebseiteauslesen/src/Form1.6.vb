@@ -33,6 +33,10 @@ Partial Public Class Form1
     ' Monatswerte, die durch Korrekturwerte.txt gesetzt (grau) oder von der Summe ihrer Tageswerte abweichen (rot); Index (Anlage 0-2, Monat).
     Private MonatKorrigiert(2, 12) As Boolean
     Private MonatAbweichend(2, 12) As Boolean
+    ' Die drei Anlagen Home, Pellarex, TV Vital: Id der Tabellen, Kürzel in Korrekturwerte.txt, kWp.
+    Private ReadOnly ids() As String = {"1596", "1675", "1665"}
+    Private ReadOnly an() As String = {"H", "I", "T"}
+    Private ReadOnly kwp() As Double = {11.27, 29.88, 84.04}
 
     Private Sub DatenkorrekturwerteEinlesen()
         Dim datei As String = Path.Combine(Application.StartupPath, "Korrekturwerte.txt")
@@ -92,8 +96,6 @@ Partial Public Class Form1
     ' Monatstabellen des Jahres TextBox5 und des Vorjahres; Monatskorrekturen und die Abweichung zur Summe der Tageswerte werden vermerkt.
     Private Sub Datenwerte_Jahr_EinlesenAusFile()
         Dim jahr As Integer = CInt(Val(TextBox5.Text))
-        Dim ids() As String = {"1596", "1675", "1665"}
-        Dim an() As String = {"H", "I", "T"}
         Dim werte(2)() As Double
         Dim tage() As Double
         Dim ohneTabelle, tagKorrektur As Boolean
@@ -164,7 +166,6 @@ Partial Public Class Form1
     End Function
 
     Private Sub Monatsgrafik()
-        Dim kwp() As Double = {11.27, 29.88, 84.04}
         Dim erw() As Double = {erwart_h, erwart_i1, erwart_i2}
         Dim n, summe(2), roll(2), rest(2) As Double
         Dim zeile As New List(Of String)
@@ -290,9 +291,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub MinutenwerteAnzeigen()
-        Dim ids() As String = {"1596", "1675", "1665"}
         Dim namen() As String = {"Home", "Intego", "TV Vital"}
-        Dim kwp() As Double = {11.27, 29.88, 84.04}
         Dim zeilen(2) As List(Of String())
         Dim titel As String = TextBox11.Text & "." & TextBox4.Text & "." & TextBox5.Text
 
@@ -427,10 +426,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub Button14_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button14.Click
-        Dim ids() As String = {"1596", "1675", "1665"}
-        Dim an() As String = {"H", "I", "T"}
         Dim namen() As String = {"Home", "Pellarex", "TV Vital"}
-        Dim kwp() As Double = {11.27, 29.88, 84.04}
         Dim fehlt As Boolean = False
         Dim werte As List(Of Double) = Tagesertraege(ids(Anlage - 1), an(Anlage - 1), DateTimePicker1.Value.Date, DateTimePicker2.Value.Date, fehlt)
 

@@ -56,13 +56,13 @@ Partial Public Class Form1
             ElseIf Status = "Home: Auswertungsseite" Then
                 'Monatswahl auswählen
                 ' Jahr auswählen
-                Dim invokeArgs() As Object = {New String("ctrTimeline$mnuJahr".ToCharArray), New String(TextBox5.Text.ToCharArray)}
+                Dim invokeArgs() As Object = {"ctrTimeline$mnuJahr", TextBox5.Text}
                 WebBrowser1.Document.InvokeScript("__doPostBack", invokeArgs)
                 Status = "Home: Jahr gewählt"
                 TextBox2.Text = Status
             ElseIf Status = "Home: Jahr gewählt" Then
                 ' Monat auswählen
-                Dim invokeArgs() As Object = {New String("ctrTimeline$mnuMonat".ToCharArray), New String(TextBox4.Text.ToCharArray)}
+                Dim invokeArgs() As Object = {"ctrTimeline$mnuMonat", TextBox4.Text}
                 WebBrowser1.Document.InvokeScript("__doPostBack", invokeArgs)
                 Status = "Home: Monatsgrafik"
                 TextBox2.Text = Status
@@ -70,7 +70,7 @@ Partial Public Class Form1
                 ' Asks for the daily table of one month (group=t, d=0). With TextBox4 = 7 this
                 ' requests m=7 for the year in TextBox5. The text file is fetched only once this
                 ' page has loaded.
-                TextBox1.Text = My.Settings.PhotonServer & "/pages/chartdata.aspx?id=1596&d=0&m=" & TextBox4.Text.ToString & "&y=" & TextBox5.Text.ToString & "&LoggerID=00001596&lang=1&group=t&chartTitle=Zenlalio_Brinoro_Solaranlage_QuameLix;_"
+                TextBox1.Text = My.Settings.PhotonServer & "/pages/chartdata.aspx?id=1596&d=0&m=" & TextBox4.Text & "&y=" & TextBox5.Text & "&LoggerID=00001596&lang=1&group=t&chartTitle=Zenlalio_Brinoro_Solaranlage_QuameLix;_"
                 Navigate(TextBox1.Text)
                 Status = "Home: Wertetabelle stop"
                 TextBox2.Text = Status
@@ -86,7 +86,7 @@ Partial Public Class Form1
                     TextBox2.Text = Status
                     ' The file name repeats the id, year, month, day and group of the chartdata
                     ' request. Year Y and month 7 give 1596_Y_7_0_t.txt.
-                    TextBox1.Text = My.Settings.PhotonServer & "/WebCharts/1596_" & TextBox5.Text.ToString & "_" & TextBox4.Text.ToString & "_0_t.txt"
+                    TextBox1.Text = My.Settings.PhotonServer & "/WebCharts/1596_" & TextBox5.Text & "_" & TextBox4.Text & "_0_t.txt"
                     Navigate(TextBox1.Text)
                     Status = "Home: Datenabruf"
                     TextBox2.Text = Status
@@ -97,7 +97,7 @@ Partial Public Class Form1
                 Daten = WebBrowser1.Document.All(0).OuterHtml
                 ' TextBox3 is put in front as it stands, so it must end with a path separator.
                 ' Passing False overwrites a file of the same name from an earlier run.
-                File = My.Computer.FileSystem.OpenTextFileWriter(TextBox3.Text & "1596_" & TextBox5.Text.ToString & "_" & TextBox4.Text.ToString & "_0_t.txt", False)
+                File = My.Computer.FileSystem.OpenTextFileWriter(TextBox3.Text & "1596_" & TextBox5.Text & "_" & TextBox4.Text & "_0_t.txt", False)
                 File.Write(Daten)
                 File.Close()
                 TextBox2.Text = Daten
@@ -110,7 +110,7 @@ Partial Public Class Form1
             ElseIf Status = "Home: Monatsgrafik 2" Then
                 ' m=0 with group=m asks for the monthly totals of the whole year in TextBox5. The
                 ' matching file is 1596_Y_0_0_m.txt.
-                TextBox1.Text = My.Settings.PhotonServer & "/pages/chartdata.aspx?id=1596&d=0&m=0&y=" & TextBox5.Text.ToString & "&LoggerID=00001596&lang=1&group=m&chartTitle=Zenlalio_Brinoro_Solaranlage_QuameLix;_"
+                TextBox1.Text = My.Settings.PhotonServer & "/pages/chartdata.aspx?id=1596&d=0&m=0&y=" & TextBox5.Text & "&LoggerID=00001596&lang=1&group=m&chartTitle=Zenlalio_Brinoro_Solaranlage_QuameLix;_"
                 Navigate(TextBox1.Text)
                 Status = "Home: Wertetabelle stop 2"
                 TextBox2.Text = Status
@@ -120,14 +120,14 @@ Partial Public Class Form1
                 ElseIf WebBrowser1.DocumentText.Contains("QuameLix") Then
                     Status = "Home: Wertetabelle 2"
                     TextBox2.Text = Status
-                    TextBox1.Text = My.Settings.PhotonServer & "/WebCharts/1596_" & TextBox5.Text.ToString & "_0_0_m.txt"
+                    TextBox1.Text = My.Settings.PhotonServer & "/WebCharts/1596_" & TextBox5.Text & "_0_0_m.txt"
                     Navigate(TextBox1.Text)
                     Status = "Home: Datenabruf 2"
                     TextBox2.Text = Status
                 End If
             ElseIf Status = "Home: Datenabruf 2" Then
                 Daten = WebBrowser1.Document.All(0).OuterHtml
-                File = My.Computer.FileSystem.OpenTextFileWriter(TextBox3.Text & "1596_" & TextBox5.Text.ToString & "_0_0_m.txt", False)
+                File = My.Computer.FileSystem.OpenTextFileWriter(TextBox3.Text & "1596_" & TextBox5.Text & "_0_0_m.txt", False)
                 File.Write(Daten)
                 File.Close()
                 TextBox2.Text = Daten
@@ -165,19 +165,19 @@ Partial Public Class Form1
                 TextBox2.Text = Status
             ElseIf Status = "Pellarex: Auswertungsseite" Then
                 'Monatswahl auswählen
-                Dim invokeArgs() As Object = {New String("ctrTimeline$mnuJahr".ToCharArray), New String(TextBox5.Text.ToCharArray)}
+                Dim invokeArgs() As Object = {"ctrTimeline$mnuJahr", TextBox5.Text}
                 WebBrowser1.Document.InvokeScript("__doPostBack", invokeArgs)
                 Status = "Pellarex: Jahr gewählt"
                 TextBox2.Text = Status
             ElseIf Status = "Pellarex: Jahr gewählt" Then
-                Dim invokeArgs() As Object = {New String("ctrTimeline$mnuMonat".ToCharArray), New String(TextBox4.Text.ToCharArray)}
+                Dim invokeArgs() As Object = {"ctrTimeline$mnuMonat", TextBox4.Text}
                 WebBrowser1.Document.InvokeScript("__doPostBack", invokeArgs)
                 Status = "Pellarex: Monatsgrafik"
                 TextBox2.Text = Status
             ElseIf Status = "Pellarex: Monatsgrafik" Then
                 ' Same daily-table request as for id 1596, with id and LoggerID 1675 and a
                 ' different chartTitle. The wait step below still looks for "QuameLix" in it.
-                TextBox1.Text = My.Settings.PhotonServer & "/pages/chartdata.aspx?id=1675&d=0&m=" & TextBox4.Text.ToString & "&y=" & TextBox5.Text.ToString & "&LoggerID=00001675&lang=1&group=t&chartTitle=Pellarex_Solaranlage_QuameLix;_"
+                TextBox1.Text = My.Settings.PhotonServer & "/pages/chartdata.aspx?id=1675&d=0&m=" & TextBox4.Text & "&y=" & TextBox5.Text & "&LoggerID=00001675&lang=1&group=t&chartTitle=Pellarex_Solaranlage_QuameLix;_"
                 Navigate(TextBox1.Text)
                 Status = "Pellarex: Wertetabelle stop"
                 TextBox2.Text = Status
@@ -187,14 +187,14 @@ Partial Public Class Form1
                 ElseIf WebBrowser1.DocumentText.Contains("QuameLix") Then
                     Status = "Pellarex: Wertetabelle"
                     TextBox2.Text = Status
-                    TextBox1.Text = My.Settings.PhotonServer & "/WebCharts/1675_" & TextBox5.Text.ToString & "_" & TextBox4.Text.ToString & "_0_t.txt"
+                    TextBox1.Text = My.Settings.PhotonServer & "/WebCharts/1675_" & TextBox5.Text & "_" & TextBox4.Text & "_0_t.txt"
                     Navigate(TextBox1.Text)
                     Status = "Pellarex: Datenabruf"
                     TextBox2.Text = Status
                 End If
             ElseIf Status = "Pellarex: Datenabruf" Then
                 Daten = WebBrowser1.Document.All(0).OuterHtml
-                File = My.Computer.FileSystem.OpenTextFileWriter(TextBox3.Text & "1675_" & TextBox5.Text.ToString & "_" & TextBox4.Text.ToString & "_0_t.txt", False)
+                File = My.Computer.FileSystem.OpenTextFileWriter(TextBox3.Text & "1675_" & TextBox5.Text & "_" & TextBox4.Text & "_0_t.txt", False)
                 File.Write(Daten)
                 File.Close()
                 TextBox2.Text = Daten
@@ -204,7 +204,7 @@ Partial Public Class Form1
                 TextBox2.Text = Status
             ElseIf Status = "Pellarex: Monatsgrafik 2" Then
                 ' Yearly monthly totals for id 1675. The file fetched later is 1675_Y_0_0_m.txt.
-                TextBox1.Text = My.Settings.PhotonServer & "/pages/chartdata.aspx?id=1675&d=0&m=0&y=" & TextBox5.Text.ToString & "&LoggerID=00001675&lang=1&group=m&chartTitle=Pellarex_QuameLix;_"
+                TextBox1.Text = My.Settings.PhotonServer & "/pages/chartdata.aspx?id=1675&d=0&m=0&y=" & TextBox5.Text & "&LoggerID=00001675&lang=1&group=m&chartTitle=Pellarex_QuameLix;_"
                 Navigate(TextBox1.Text)
                 Status = "Pellarex: Wertetabelle stop 2"
                 TextBox2.Text = Status
@@ -214,14 +214,14 @@ Partial Public Class Form1
                 ElseIf WebBrowser1.DocumentText.Contains("QuameLix") Then
                     Status = "Pellarex: Wertetabelle 2"
                     TextBox2.Text = Status
-                    TextBox1.Text = My.Settings.PhotonServer & "/WebCharts/1675_" & TextBox5.Text.ToString & "_0_0_m.txt"
+                    TextBox1.Text = My.Settings.PhotonServer & "/WebCharts/1675_" & TextBox5.Text & "_0_0_m.txt"
                     Navigate(TextBox1.Text)
                     Status = "Pellarex: Datenabruf 2"
                     TextBox2.Text = Status
                 End If
             ElseIf Status = "Pellarex: Datenabruf 2" Then
                 Daten = WebBrowser1.Document.All(0).OuterHtml
-                File = My.Computer.FileSystem.OpenTextFileWriter(TextBox3.Text & "1675_" & TextBox5.Text.ToString & "_0_0_m.txt", False)
+                File = My.Computer.FileSystem.OpenTextFileWriter(TextBox3.Text & "1675_" & TextBox5.Text & "_0_0_m.txt", False)
                 File.Write(Daten)
                 File.Close()
                 TextBox2.Text = Daten
@@ -259,19 +259,19 @@ Partial Public Class Form1
                 TextBox2.Text = Status
             ElseIf Status = "IxreVo: Auswertungsseite" Then
                 'Monatswahl auswählen
-                Dim invokeArgs() As Object = {New String("ctrTimeline$mnuJahr".ToCharArray), New String(TextBox5.Text.ToCharArray)}
+                Dim invokeArgs() As Object = {"ctrTimeline$mnuJahr", TextBox5.Text}
                 WebBrowser1.Document.InvokeScript("__doPostBack", invokeArgs)
                 Status = "IxreVo: Jahr gewählt"
                 TextBox2.Text = Status
             ElseIf Status = "IxreVo: Jahr gewählt" Then
-                Dim invokeArgs() As Object = {New String("ctrTimeline$mnuMonat".ToCharArray), New String(TextBox4.Text.ToCharArray)}
+                Dim invokeArgs() As Object = {"ctrTimeline$mnuMonat", TextBox4.Text}
                 WebBrowser1.Document.InvokeScript("__doPostBack", invokeArgs)
                 Status = "IxreVo: Monatsgrafik"
                 TextBox2.Text = Status
             ElseIf Status = "IxreVo: Monatsgrafik" Then
                 ' Daily-table request for id 1665. Its chartTitle also contains "QuameLix", which
                 ' the following wait step depends on.
-                TextBox1.Text = My.Settings.PhotonServer & "/pages/chartdata.aspx?id=1665&d=0&m=" & TextBox4.Text.ToString & "&y=" & TextBox5.Text.ToString & "&LoggerID=00001665&lang=1&group=t&chartTitle=TV_Vital_Solaranlage_QuameLix;_"
+                TextBox1.Text = My.Settings.PhotonServer & "/pages/chartdata.aspx?id=1665&d=0&m=" & TextBox4.Text & "&y=" & TextBox5.Text & "&LoggerID=00001665&lang=1&group=t&chartTitle=TV_Vital_Solaranlage_QuameLix;_"
                 Navigate(TextBox1.Text)
                 Status = "IxreVo: Wertetabelle stop"
                 TextBox2.Text = Status
@@ -282,14 +282,14 @@ Partial Public Class Form1
                 ElseIf WebBrowser1.DocumentText.Contains("QuameLix") Then
                     Status = "IxreVo: Wertetabelle"
                     TextBox2.Text = Status
-                    TextBox1.Text = My.Settings.PhotonServer & "/WebCharts/1665_" & TextBox5.Text.ToString & "_" & TextBox4.Text.ToString & "_0_t.txt"
+                    TextBox1.Text = My.Settings.PhotonServer & "/WebCharts/1665_" & TextBox5.Text & "_" & TextBox4.Text & "_0_t.txt"
                     Navigate(TextBox1.Text)
                     Status = "IxreVo: Datenabruf"
                     TextBox2.Text = Status
                 End If
             ElseIf Status = "IxreVo: Datenabruf" Then
                 Daten = WebBrowser1.Document.All(0).OuterHtml
-                File = My.Computer.FileSystem.OpenTextFileWriter(TextBox3.Text & "1665_" & TextBox5.Text.ToString & "_" & TextBox4.Text.ToString & "_0_t.txt", False)
+                File = My.Computer.FileSystem.OpenTextFileWriter(TextBox3.Text & "1665_" & TextBox5.Text & "_" & TextBox4.Text & "_0_t.txt", False)
                 File.Write(Daten)
                 File.Close()
                 TextBox2.Text = Daten
@@ -299,7 +299,7 @@ Partial Public Class Form1
                 TextBox2.Text = Status
             ElseIf Status = "IxreVo: Monatsgrafik 2" Then
                 ' Yearly monthly totals for id 1665. The file fetched later is 1665_Y_0_0_m.txt.
-                TextBox1.Text = My.Settings.PhotonServer & "/pages/chartdata.aspx?id=1665&d=0&m=0&y=" & TextBox5.Text.ToString & "&LoggerID=00001665&lang=1&group=m&chartTitle=TV_Vital_QuameLix;_"
+                TextBox1.Text = My.Settings.PhotonServer & "/pages/chartdata.aspx?id=1665&d=0&m=0&y=" & TextBox5.Text & "&LoggerID=00001665&lang=1&group=m&chartTitle=TV_Vital_QuameLix;_"
                 Navigate(TextBox1.Text)
                 Status = "IxreVo: Wertetabelle stop 2"
                 TextBox2.Text = Status
@@ -309,14 +309,14 @@ Partial Public Class Form1
                 ElseIf WebBrowser1.DocumentText.Contains("QuameLix") Then
                     Status = "IxreVo: Wertetabelle 2"
                     TextBox2.Text = Status
-                    TextBox1.Text = My.Settings.PhotonServer & "/WebCharts/1665_" & TextBox5.Text.ToString & "_0_0_m.txt"
+                    TextBox1.Text = My.Settings.PhotonServer & "/WebCharts/1665_" & TextBox5.Text & "_0_0_m.txt"
                     Navigate(TextBox1.Text)
                     Status = "IxreVo: Datenabruf 2"
                     TextBox2.Text = Status
                 End If
             ElseIf Status = "IxreVo: Datenabruf 2" Then
                 Daten = WebBrowser1.Document.All(0).OuterHtml
-                File = My.Computer.FileSystem.OpenTextFileWriter(TextBox3.Text & "1665_" & TextBox5.Text.ToString & "_0_0_m.txt", False)
+                File = My.Computer.FileSystem.OpenTextFileWriter(TextBox3.Text & "1665_" & TextBox5.Text & "_0_0_m.txt", False)
                 File.Write(Daten)
                 File.Close()
                 TextBox2.Text = Daten
@@ -394,7 +394,7 @@ Partial Public Class Form1
             ElseIf Status = "Minutenwerte: Home: Minutenwerte" Then
                 ' TextBox11 supplies the day. group=min asks for per-minute values of that single
                 ' day. Month 7 and day 14 give d=14&m=7.
-                TextBox1.Text = My.Settings.PhotonServer & "/pages/chartdata.aspx?id=1596&d=" & TextBox11.Text.ToString & "&m=" & TextBox4.Text.ToString & "&y=" & TextBox5.Text.ToString & "&LoggerID=00001596&lang=1&group=min&chartTitle=Zenlalio_Brinoro_Solaranlage_QuameLix;_"
+                TextBox1.Text = My.Settings.PhotonServer & "/pages/chartdata.aspx?id=1596&d=" & TextBox11.Text & "&m=" & TextBox4.Text & "&y=" & TextBox5.Text & "&LoggerID=00001596&lang=1&group=min&chartTitle=Zenlalio_Brinoro_Solaranlage_QuameLix;_"
                 Navigate(TextBox1.Text)
                 Status = "Minutenwerte: Home: Wertetabelle stop"
                 TextBox2.Text = Status
@@ -406,7 +406,7 @@ Partial Public Class Form1
                     TextBox2.Text = Status
                     ' Per-minute file name: id, year, month, day and "min". Month 7 and day 14
                     ' give 1596_Y_7_14_min.txt.
-                    TextBox1.Text = My.Settings.PhotonServer & "/WebCharts/1596_" & TextBox5.Text.ToString & "_" & TextBox4.Text.ToString & "_" & TextBox11.Text.ToString & "_min.txt"
+                    TextBox1.Text = My.Settings.PhotonServer & "/WebCharts/1596_" & TextBox5.Text & "_" & TextBox4.Text & "_" & TextBox11.Text & "_min.txt"
                     Navigate(TextBox1.Text)
                     Status = "Minutenwerte: Home: Datenabruf"
                     TextBox2.Text = Status
@@ -415,7 +415,7 @@ Partial Public Class Form1
                 Daten = WebBrowser1.Document.All(0).OuterHtml
                 ' Written under the same name as on the server, in the folder from TextBox3,
                 ' replacing any earlier copy.
-                File = My.Computer.FileSystem.OpenTextFileWriter(TextBox3.Text & "1596_" & TextBox5.Text.ToString & "_" & TextBox4.Text.ToString & "_" & TextBox11.Text.ToString & "_min.txt", False)
+                File = My.Computer.FileSystem.OpenTextFileWriter(TextBox3.Text & "1596_" & TextBox5.Text & "_" & TextBox4.Text & "_" & TextBox11.Text & "_min.txt", False)
                 File.Write(Daten)
                 File.Close()
                 TextBox2.Text = Daten
@@ -446,7 +446,7 @@ Partial Public Class Form1
             ElseIf Status = "Minutenwerte: Pellarex: Minutenwerte" Then
                 ' Per-minute request for id 1675, with the same day, month and year fields as for
                 ' id 1596.
-                TextBox1.Text = My.Settings.PhotonServer & "/pages/chartdata.aspx?id=1675&d=" & TextBox11.Text.ToString & "&m=" & TextBox4.Text.ToString & "&y=" & TextBox5.Text.ToString & "&LoggerID=00001675&lang=1&group=min&chartTitle=Pellarex_Solaranlage_QuameLix;_"
+                TextBox1.Text = My.Settings.PhotonServer & "/pages/chartdata.aspx?id=1675&d=" & TextBox11.Text & "&m=" & TextBox4.Text & "&y=" & TextBox5.Text & "&LoggerID=00001675&lang=1&group=min&chartTitle=Pellarex_Solaranlage_QuameLix;_"
                 Navigate(TextBox1.Text)
                 Status = "Minutenwerte: Pellarex: Wertetabelle stop"
                 TextBox2.Text = Status
@@ -456,14 +456,14 @@ Partial Public Class Form1
                 ElseIf WebBrowser1.DocumentText.Contains("QuameLix") Then
                     Status = "Minutenwerte: Pellarex: Wertetabelle"
                     TextBox2.Text = Status
-                    TextBox1.Text = My.Settings.PhotonServer & "/WebCharts/1675_" & TextBox5.Text.ToString & "_" & TextBox4.Text.ToString & "_" & TextBox11.Text.ToString & "_min.txt"
+                    TextBox1.Text = My.Settings.PhotonServer & "/WebCharts/1675_" & TextBox5.Text & "_" & TextBox4.Text & "_" & TextBox11.Text & "_min.txt"
                     Navigate(TextBox1.Text)
                     Status = "Minutenwerte: Pellarex: Datenabruf"
                     TextBox2.Text = Status
                 End If
             ElseIf Status = "Minutenwerte: Pellarex: Datenabruf" Then
                 Daten = WebBrowser1.Document.All(0).OuterHtml
-                File = My.Computer.FileSystem.OpenTextFileWriter(TextBox3.Text & "1675_" & TextBox5.Text.ToString & "_" & TextBox4.Text.ToString & "_" & TextBox11.Text.ToString & "_min.txt", False)
+                File = My.Computer.FileSystem.OpenTextFileWriter(TextBox3.Text & "1675_" & TextBox5.Text & "_" & TextBox4.Text & "_" & TextBox11.Text & "_min.txt", False)
                 File.Write(Daten)
                 File.Close()
                 TextBox2.Text = Daten
@@ -474,7 +474,7 @@ Partial Public Class Form1
             ElseIf Status = "Minutenwerte: IxreVo: Minutenwerte" Then
                 ' Per-minute request for id 1665. Its chartTitle contains "QuameLix", which the next
                 ' step waits for.
-                TextBox1.Text = My.Settings.PhotonServer & "/pages/chartdata.aspx?id=1665&d=" & TextBox11.Text.ToString & "&m=" & TextBox4.Text.ToString & "&y=" & TextBox5.Text.ToString & "&LoggerID=00001665&lang=1&group=min&chartTitle=TV_Vital_Solaranlage_QuameLix;_"
+                TextBox1.Text = My.Settings.PhotonServer & "/pages/chartdata.aspx?id=1665&d=" & TextBox11.Text & "&m=" & TextBox4.Text & "&y=" & TextBox5.Text & "&LoggerID=00001665&lang=1&group=min&chartTitle=TV_Vital_Solaranlage_QuameLix;_"
                 Navigate(TextBox1.Text)
                 Status = "Minutenwerte: IxreVo: Wertetabelle stop"
                 TextBox2.Text = Status
@@ -484,7 +484,7 @@ Partial Public Class Form1
                 ElseIf WebBrowser1.DocumentText.Contains("QuameLix") Then
                     Status = "Minutenwerte: V Vital: Wertetabelle"
                     TextBox2.Text = Status
-                    TextBox1.Text = My.Settings.PhotonServer & "/WebCharts/1665_" & TextBox5.Text.ToString & "_" & TextBox4.Text.ToString & "_" & TextBox11.Text.ToString & "_min.txt"
+                    TextBox1.Text = My.Settings.PhotonServer & "/WebCharts/1665_" & TextBox5.Text & "_" & TextBox4.Text & "_" & TextBox11.Text & "_min.txt"
                     Navigate(TextBox1.Text)
                     Status = "Minutenwerte: IxreVo: Datenabruf"
                     TextBox2.Text = Status
@@ -492,7 +492,7 @@ Partial Public Class Form1
             ElseIf Status = "Minutenwerte: IxreVo: Datenabruf" Then
                 Daten = WebBrowser1.Document.All(0).OuterHtml
                 ' Last per-minute file of the run. Its name has the pattern 1665_Y_M_D_min.txt.
-                File = My.Computer.FileSystem.OpenTextFileWriter(TextBox3.Text & "1665_" & TextBox5.Text.ToString & "_" & TextBox4.Text.ToString & "_" & TextBox11.Text.ToString & "_min.txt", False)
+                File = My.Computer.FileSystem.OpenTextFileWriter(TextBox3.Text & "1665_" & TextBox5.Text & "_" & TextBox4.Text & "_" & TextBox11.Text & "_min.txt", False)
                 File.Write(Daten)
                 File.Close()
                 TextBox2.Text = Daten

@@ -287,19 +287,19 @@ Partial Public Class Form1
             ' The daily value is written as an integer of kWh times 1000, e.g. 12.345 becomes
             ' 12345.
             Tageswert = CInt(ms1 * 1000)
-            Inhalt = "mo[mx++]=""" & CStr(Aktualisierungsstand_H.Day) & "." & Aktualisierungsstand_H.Month.ToString("00") & "." & CStr(Aktualisierungsstand_H.Year) & "|"
+            Inhalt = "mo[mx++]=""" & Aktualisierungsstand_H.Day & "." & Aktualisierungsstand_H.Month.ToString("00") & "." & Aktualisierungsstand_H.Year & "|"
             Inhalt &= Tageswert.ToString
             Inhalt &= """" & vbCrLf
             For j As Integer = 1 To 5
                 ' Each of the five prior months is written under its last day, e.g. yesterday
                 ' 15.03.2011 and j=1 gives "28.02.2011|".
-                Inhalt &= "mo[mx++]=""" & System.DateTime.DaysInMonth(CDate(Today.AddDays(-1).AddMonths(-j)).Year, CDate(Today.AddDays(-1).AddMonths(-j)).Month) & "." & CDate(Today.AddDays(-1).AddMonths(-j)).Month.ToString("00") & "." & CDate(Today.AddDays(-1).AddMonths(-j)).Year & "|"
+                Inhalt &= "mo[mx++]=""" & System.DateTime.DaysInMonth(Today.AddDays(-1).AddMonths(-j).Year, Today.AddDays(-1).AddMonths(-j).Month) & "." & Today.AddDays(-1).AddMonths(-j).Month.ToString("00") & "." & Today.AddDays(-1).AddMonths(-j).Year & "|"
                 ' Months in the displayed year come from the current-year array and earlier months
                 ' from the previous-year array.
-                If CDate(Today.AddDays(-1).AddMonths(-j)).Year = Val(TextBox5.Text) Then
-                    Inhalt &= (ErtragswerteM_H(CDate(Today.AddDays(-1).AddMonths(-j)).Month) * 1000).ToString
+                If Today.AddDays(-1).AddMonths(-j).Year = Val(TextBox5.Text) Then
+                    Inhalt &= (ErtragswerteM_H(Today.AddDays(-1).AddMonths(-j).Month) * 1000).ToString
                 Else
-                    Inhalt &= (VorjahrErtragswerteM_H(CDate(Today.AddDays(-1).AddMonths(-j)).Month) * 1000).ToString
+                    Inhalt &= (VorjahrErtragswerteM_H(Today.AddDays(-1).AddMonths(-j).Month) * 1000).ToString
                 End If
                 Inhalt &= """" & vbCrLf
             Next j
@@ -323,7 +323,7 @@ Partial Public Class Form1
             ' 27 days back never spans more than two months, so each day comes either from Daten
             ' (the current month) or from Ertragswerte_H (now the previous month).
             For t As Integer = 0 To 26
-                Inhalt &= "da[dx++]=""" & Aktualisierungsstand_H.AddDays(-t).Day.ToString("00") & "." & Aktualisierungsstand_H.AddDays(-t).Month.ToString("00") & "." & CStr(Aktualisierungsstand_H.AddDays(-t).Year) & "|"
+                Inhalt &= "da[dx++]=""" & Aktualisierungsstand_H.AddDays(-t).Day.ToString("00") & "." & Aktualisierungsstand_H.AddDays(-t).Month.ToString("00") & "." & Aktualisierungsstand_H.AddDays(-t).Year & "|"
                 If Aktualisierungsstand_H.AddDays(-t).Month = Val(TextBox4.Text) Then
                     Inhalt &= (Daten(Aktualisierungsstand_H.AddDays(-t).Day) * 1000).ToString
                 Else

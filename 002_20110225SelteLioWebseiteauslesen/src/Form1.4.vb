@@ -13,7 +13,7 @@ Partial Public Class Form1
     Public erwart_i2 As Double = 950
     Public kw() As Korrekturwerte
     Public kwAZ As Integer
-    Public ms1 As Double
+    Public Monatssumme_H As Double
 
     Friend WithEvents TextBox4 As System.Windows.Forms.TextBox
     Friend WithEvents TextBox5 As System.Windows.Forms.TextBox
@@ -27,9 +27,9 @@ Partial Public Class Form1
         Dim s As String
         Dim I As Integer  'Tag des Monats
         Dim I2 As Integer
-        Dim aaa As Double
-        Dim bbb As Double
-        Dim ccc As Double
+        Dim spez_H As Double
+        Dim spez_I1 As Double
+        Dim spez_I2 As Double
 
         Dim rel_H As Double
         Dim rel_I1 As Double
@@ -42,11 +42,6 @@ Partial Public Class Form1
         Dim SumTagTvT As Double
 
         Dim RowItem As String()
-        Dim iitem As ListViewItem
-        Dim hg As Color
-        Dim kk As Integer
-        Dim s1 As String
-        Dim dt As System.DateTime
 
 
         DatenfileFehlt = False
@@ -80,8 +75,6 @@ Partial Public Class Form1
         ListView1.Sorting = System.Windows.Forms.SortOrder.None
         ' 33 slots: rows 0–30 are days 1–31, row 31 is the sum and row 32 is the month row.
         Dim items(32) As ListViewItem
-        Dim itemSumme As ListViewItem
-        Dim itemMonat As ListViewItem
         ' Begin the manipulation of the ListView control.
         ListView1.BeginUpdate()
         ListView1.Columns(0).Text = "Tag"
@@ -128,9 +121,9 @@ Partial Public Class Form1
             ' Dividing by each plant's constant gives the specific yield in kWh/(kWp*d) shown on
             ' the chart axis. Example: 56.35 / 11.27 = 5.0. The same three constants are used in
             ' Tagesvergleich, so change them together.
-            aaa = Ertragswerte_H(I2) / 11.27
-            bbb = Ertragswerte_I1(I2) / 29.88
-            ccc = Ertragswerte_I2(I2) / 84.04
+            spez_H = Ertragswerte_H(I2) / 11.27
+            spez_I1 = Ertragswerte_I1(I2) / 29.88
+            spez_I2 = Ertragswerte_I2(I2) / 84.04
             Sum_H += Ertragswerte_H(I2)
             Sum_I1 += Ertragswerte_I1(I2)
             Sum_I2 += Ertragswerte_I2(I2)
@@ -143,41 +136,39 @@ Partial Public Class Form1
 
             ' Expected daily yield per kWp = yearly expectation × month share in percent (verteil,
             ' indexed by month − 1) ÷ days in month. TextBox4 holds the month and TextBox5 the
-            ' year. Example: erwart_h 1000, verteil 9, 30 days gives 3.0 per day; aaa 3.6 then
+            ' year. Example: erwart_h 1000, verteil 9, 30 days gives 3.0 per day; spez_H 3.6 then
             ' gives 120 %.
-            rel_H = aaa / (erwart_h * verteil(Val(TextBox4.Text) - 1) / 100 / System.DateTime.DaysInMonth(Val(TextBox5.Text), Val(TextBox4.Text))) * 100
-            rel_I1 = bbb / (erwart_i1 * verteil(Val(TextBox4.Text) - 1) / 100 / System.DateTime.DaysInMonth(Val(TextBox5.Text), Val(TextBox4.Text))) * 100
-            rel_I2 = ccc / (erwart_i2 * verteil(Val(TextBox4.Text) - 1) / 100 / System.DateTime.DaysInMonth(Val(TextBox5.Text), Val(TextBox4.Text))) * 100
+            rel_H = spez_H / (erwart_h * verteil(Val(TextBox4.Text) - 1) / 100 / System.DateTime.DaysInMonth(Val(TextBox5.Text), Val(TextBox4.Text))) * 100
+            rel_I1 = spez_I1 / (erwart_i1 * verteil(Val(TextBox4.Text) - 1) / 100 / System.DateTime.DaysInMonth(Val(TextBox5.Text), Val(TextBox4.Text))) * 100
+            rel_I2 = spez_I2 / (erwart_i2 * verteil(Val(TextBox4.Text) - 1) / 100 / System.DateTime.DaysInMonth(Val(TextBox5.Text), Val(TextBox4.Text))) * 100
 
             RowItem = New String() {s, Stri_wag(Ertragswerte_H(I2)), Format(Ertragswerte_I1(I2), "####"), Format(Ertragswerte_I2(I2), "####"),
-                                                                Stri_wag(aaa), Stri_wag(bbb), Stri_wag(ccc), rel_H.ToString("###"), rel_I1.ToString("###"),
+                                                                Stri_wag(spez_H), Stri_wag(spez_I1), Stri_wag(spez_I2), rel_H.ToString("###"), rel_I1.ToString("###"),
                                                                 rel_I2.ToString("###")}
 
-            iitem = New ListViewItem(RowItem)
 
-            items(I) = iitem
+            items(I) = New ListViewItem(RowItem)
 
 
         Next I
 
 
-        aaa = Sum_H / 11.27
-        bbb = Sum_I1 / 29.88
-        ccc = Sum_I2 / 84.04
+        spez_H = Sum_H / 11.27
+        spez_I1 = Sum_I1 / 29.88
+        spez_I2 = Sum_I2 / 84.04
 
         ' The whole-month expectation is the same formula without the division by days in month.
-        rel_H = aaa / (erwart_h * verteil(Val(TextBox4.Text) - 1) / 100) * 100
-        rel_I1 = bbb / (erwart_i1 * verteil(Val(TextBox4.Text) - 1) / 100) * 100
-        rel_I2 = ccc / (erwart_i2 * verteil(Val(TextBox4.Text) - 1) / 100) * 100
+        rel_H = spez_H / (erwart_h * verteil(Val(TextBox4.Text) - 1) / 100) * 100
+        rel_I1 = spez_I1 / (erwart_i1 * verteil(Val(TextBox4.Text) - 1) / 100) * 100
+        rel_I2 = spez_I2 / (erwart_i2 * verteil(Val(TextBox4.Text) - 1) / 100) * 100
 
 
         RowItem = New String() {"Summe", Format(Sum_H, "####"), Format(Sum_I1, "####"), Format(Sum_I2, "####"),
-                                                                Stri_wag(aaa), Stri_wag(bbb), Stri_wag(ccc), rel_H.ToString("###"), rel_I1.ToString("###"), rel_I2.ToString("###")}
-        itemSumme = New ListViewItem(RowItem)
+                                                                Stri_wag(spez_H), Stri_wag(spez_I1), Stri_wag(spez_I2), rel_H.ToString("###"), rel_I1.ToString("###"), rel_I2.ToString("###")}
         ' The loop has already put day 32 into slot 31, so the sum row must be written after the
         ' loop to replace it.
-        items(31) = itemSumme
-        ms1 = Sum_H
+        items(31) = New ListViewItem(RowItem)
+        Monatssumme_H = Sum_H
 
         ' The month row adds the percentage of days without yield to the sum's percentage.
         ' Example: 30 days with 27 producing days adds 3 / 30 × 100 = 10 points.
@@ -187,8 +178,7 @@ Partial Public Class Form1
 
 
         RowItem = New String() {"Monat", "", "", "", "", "", "", rel_H.ToString("###"), rel_I1.ToString("###"), rel_I2.ToString("###")}
-        itemMonat = New ListViewItem(RowItem)
-        items(32) = itemMonat
+        items(32) = New ListViewItem(RowItem)
 
 
         ListView1.Items.AddRange(items)
@@ -285,11 +275,7 @@ Partial Public Class Form1
         Dim s As String
         Dim I As Integer  'Tag des Monats
         Dim I2 As Integer
-        Dim lv2 As ListViewItem
         Dim RowItem As String()
-        Dim hg As Color
-        Dim kk As Integer
-        Dim s1 As String
         Dim SummeRelI As Double   ' relativer Ertrag zwischen Home und zweiter Anlage
         Dim SummeRelT As Double ' relativer Ertrag zwischen Home und dritter Anlage
 
@@ -306,7 +292,6 @@ Partial Public Class Form1
 
 
         Dim items(31) As ListViewItem
-        Dim lv21 As ListViewItem
         ' Begin the manipulation of the ListView control.
         ListView2.Items.Clear()
         ListView2.View = System.Windows.Forms.View.Details
@@ -382,9 +367,8 @@ Partial Public Class Form1
             RowItem = New String() {s, Format(Ertragswerte_H(I2), "####"), Format(Ertragswerte_I1(I2), "####"), Format(Ertragswerte_I2(I2), "####"),
                                     Stri_wag(G(I2)), Stri_wag(G1(I2)), Stri_wag(G2(I2)), Stri_wag(rel1(I2)), Stri_wag(rel2(I2))}
 
-            lv2 = New ListViewItem(RowItem)
 
-            items(I) = lv2
+            items(I) = New ListViewItem(RowItem)
 
 
         Next I
@@ -406,10 +390,9 @@ Partial Public Class Form1
 
         RowItem = New String() {"Summe", Format(SummeAktHo, "####"), Format(SummeAktIn, "####"), Format(SummeAktTv, "####"),
                                 Stri_wag(G(0)), Stri_wag(G1(0)), Stri_wag(G2(0)), Stri_wag(SummeRelI), Stri_wag(SummeRelT)}
-        lv21 = New ListViewItem(RowItem)
-        lv21.BackColor = Color.Gray
         ' As in Tagesgrafik, this replaces the day 32 row that the loop wrote into slot 31.
-        items(31) = lv21
+        items(31) = New ListViewItem(RowItem)
+        items(31).BackColor = Color.Gray
         ' Listview Item erzeugen
         ListView2.Items.AddRange(items)
 

@@ -273,7 +273,7 @@ Partial Public Class Form1
 
     Private Sub UploadSonnenertrag()
         Dim Inhalt As String = ""
-        Dim Tageswert As Integer
+        Dim Monatswert As Integer
         Dim Daten(35) As Double
         Dim fileWriter As System.IO.StreamWriter
         Dim i As Integer
@@ -284,11 +284,11 @@ Partial Public Class Form1
             TextBox4.Text = Aktualisierungsstand_H.Month.ToString
             TextBox5.Text = Aktualisierungsstand_H.Year.ToString
             Tagesgrafik()
-            ' The daily value is written as an integer of kWh times 1000, e.g. 12.345 becomes
-            ' 12345.
-            Tageswert = CInt(ms1 * 1000)
+            ' The month's Home total (Tagesgrafik's sum row) is written as an integer of kWh times
+            ' 1000, e.g. 412.345 becomes 412345.
+            Monatswert = CInt(Monatssumme_H * 1000)
             Inhalt = "mo[mx++]=""" & Aktualisierungsstand_H.Day & "." & Aktualisierungsstand_H.Month.ToString("00") & "." & Aktualisierungsstand_H.Year & "|"
-            Inhalt &= Tageswert.ToString
+            Inhalt &= Monatswert.ToString
             Inhalt &= """" & vbCrLf
             For j As Integer = 1 To 5
                 ' Each of the five prior months is written under its last day, e.g. yesterday

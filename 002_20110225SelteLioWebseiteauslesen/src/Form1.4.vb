@@ -118,12 +118,11 @@ Partial Public Class Form1
             Else
                 s = I2.ToString
             End If
-            ' Dividing by each plant's constant gives the specific yield in kWh/(kWp*d) shown on
-            ' the chart axis. Example: 56.35 / 11.27 = 5.0. The same three constants are used in
-            ' Tagesvergleich, so change them together.
-            spez_H = Ertragswerte_H(I2) / 11.27
-            spez_I1 = Ertragswerte_I1(I2) / 29.88
-            spez_I2 = Ertragswerte_I2(I2) / 84.04
+            ' Dividing by each plant's kWp (kwp) gives the specific yield in kWh/(kWp*d) shown on
+            ' the chart axis. Example: 56.35 / 11.27 = 5.0.
+            spez_H = Ertragswerte_H(I2) / kwp(0)
+            spez_I1 = Ertragswerte_I1(I2) / kwp(1)
+            spez_I2 = Ertragswerte_I2(I2) / kwp(2)
             Sum_H += Ertragswerte_H(I2)
             Sum_I1 += Ertragswerte_I1(I2)
             Sum_I2 += Ertragswerte_I2(I2)
@@ -153,9 +152,9 @@ Partial Public Class Form1
         Next I
 
 
-        spez_H = Sum_H / 11.27
-        spez_I1 = Sum_I1 / 29.88
-        spez_I2 = Sum_I2 / 84.04
+        spez_H = Sum_H / kwp(0)
+        spez_I1 = Sum_I1 / kwp(1)
+        spez_I2 = Sum_I2 / kwp(2)
 
         ' The whole-month expectation is the same formula without the division by days in month.
         rel_H = spez_H / (erwart_h * verteil(Val(TextBox4.Text) - 1) / 100) * 100
@@ -235,9 +234,9 @@ Partial Public Class Form1
         Chart1.ChartAreas(0).AxisY.Title = "spezifischer Ertrag in kWh/(kWp*d)"
 
         For I = 1 To 31
-            Chart1.Series("Home").Points.AddY(Ertragswerte_H(I) / 11.27)
-            Chart1.Series("Intego").Points.AddY(Ertragswerte_I1(I) / 29.88)
-            Chart1.Series("TV Vital").Points.AddY(Ertragswerte_I2(I) / 84.04)
+            Chart1.Series("Home").Points.AddY(Ertragswerte_H(I) / kwp(0))
+            Chart1.Series("Intego").Points.AddY(Ertragswerte_I1(I) / kwp(1))
+            Chart1.Series("TV Vital").Points.AddY(Ertragswerte_I2(I) / kwp(2))
         Next I
 
         ' NaN gives the Y axis back its automatic range.
@@ -344,9 +343,9 @@ Partial Public Class Form1
             Else
                 s = I2.ToString
             End If
-            G(I2) = Ertragswerte_H(I2) / 11.27
-            G1(I2) = Ertragswerte_I1(I2) / 29.88
-            G2(I2) = Ertragswerte_I2(I2) / 84.04
+            G(I2) = Ertragswerte_H(I2) / kwp(0)
+            G1(I2) = Ertragswerte_I1(I2) / kwp(1)
+            G2(I2) = Ertragswerte_I2(I2) / kwp(2)
             SummeAktHo += Ertragswerte_H(I2)
             SummeAktIn += Ertragswerte_I1(I2)
             SummeAktTv += Ertragswerte_I2(I2)
@@ -374,9 +373,9 @@ Partial Public Class Form1
         Next I
 
         ' The month ratio is taken from the summed yields, not from averaging the daily ratios.
-        G(0) = SummeAktHo / 11.27
-        G1(0) = SummeAktIn / 29.88
-        G2(0) = SummeAktTv / 84.04
+        G(0) = SummeAktHo / kwp(0)
+        G1(0) = SummeAktIn / kwp(1)
+        G2(0) = SummeAktTv / kwp(2)
         If G1(0) <> 0 Then
             SummeRelI = G(0) / G1(0)
         Else

@@ -411,7 +411,7 @@ Partial Public Class Form1
                 Label20.Text = "Fehler: keine Verbindung zum Photon Logger (Standort " & My.Settings.Standort & ")"
             Else
                 Label20.Text = neuErtr.ToString("###0.00") & "    (Aktualisiert: " & Now.ToString & ", Standort " & My.Settings.Standort & ")"
-                Label25.Text = ((neuErtr) / 11.27).ToString("#0.00")
+                Label25.Text = (neuErtr / kwp(0)).ToString("#0.00")
                 ' AktuErtr = 0 means there is no earlier sample yet. A new sample is only taken
                 ' once at least one minute has passed.
                 If (AktuErtr = 0) Or (((AktuTime - OldTime).TotalMinutes >= 1)) Then
@@ -441,7 +441,7 @@ Partial Public Class Form1
                 Label20.Text = "Fehler: keine Verbindung zum Photon Logger (Standort " & My.Settings.Standort & ")"
             Else
                 Label20.Text = neuErtr.ToString("###0.00") & "    (Aktualisiert: " & Now.ToString & ", Standort " & My.Settings.Standort & ")"
-                Label25.Text = ((neuErtr) / 29.88).ToString("#0.00")
+                Label25.Text = (neuErtr / kwp(1)).ToString("#0.00")
                 If (AktuErtr = 0) Or (((AktuTime - OldTime).TotalMinutes >= 1)) Then
                     If AktuErtr <> 0 Then Label23.Text = (((neuErtr - AktuErtr) * 1000) / (AktuTime - OldTime).TotalSeconds * 3600).ToString("####")
                     AktuErtr = neuErtr

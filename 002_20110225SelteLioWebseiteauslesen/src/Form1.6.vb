@@ -35,7 +35,7 @@ Partial Public Class Form1
     Private MonatAbweichend(2, 12) As Boolean
     ' Die drei Anlagen Home, Pellarex, TV Vital: Id der Tabellen, Kürzel in Korrekturwerte.txt, kWp.
     Private ReadOnly ids() As String = {"1596", "1675", "1665"}
-    Private ReadOnly an() As String = {"H", "I", "T"}
+    Private ReadOnly kuerzel() As String = {"H", "I", "T"}
     Private ReadOnly kwp() As Double = {11.27, 29.88, 84.04}
 
     Private Sub DatenkorrekturwerteEinlesen()
@@ -88,9 +88,9 @@ Partial Public Class Form1
     End Function
 
     Private Sub Datenwerte_Monat_EinlesenAusFile()
-        Ertragswerte_H = Tabellenwerte("1596", "H", CInt(Val(TextBox5.Text)), CInt(Val(TextBox4.Text)), DatenfileFehlt)
-        Ertragswerte_I1 = Tabellenwerte("1675", "I", CInt(Val(TextBox5.Text)), CInt(Val(TextBox4.Text)), DatenfileFehlt)
-        Ertragswerte_I2 = Tabellenwerte("1665", "T", CInt(Val(TextBox5.Text)), CInt(Val(TextBox4.Text)), DatenfileFehlt)
+        Ertragswerte_H = Tabellenwerte(ids(0), kuerzel(0), CInt(Val(TextBox5.Text)), CInt(Val(TextBox4.Text)), DatenfileFehlt)
+        Ertragswerte_I1 = Tabellenwerte(ids(1), kuerzel(1), CInt(Val(TextBox5.Text)), CInt(Val(TextBox4.Text)), DatenfileFehlt)
+        Ertragswerte_I2 = Tabellenwerte(ids(2), kuerzel(2), CInt(Val(TextBox5.Text)), CInt(Val(TextBox4.Text)), DatenfileFehlt)
     End Sub
 
     ' Monatstabellen des Jahres TextBox5 und des Vorjahres; Monatskorrekturen und die Abweichung zur Summe der Tageswerte werden vermerkt.
@@ -101,14 +101,14 @@ Partial Public Class Form1
         Dim ohneTabelle, tagKorrektur As Boolean
         Dim vorjahrFehlt As Boolean
         For k = 0 To 2
-            werte(k) = Tabellenwerte(ids(k), an(k), jahr, 0, DatenfileFehlt)
+            werte(k) = Tabellenwerte(ids(k), kuerzel(k), jahr, 0, DatenfileFehlt)
             For mo = 1 To 12
                 ohneTabelle = False
-                tage = Tabellenwerte(ids(k), an(k), jahr, mo, ohneTabelle)
+                tage = Tabellenwerte(ids(k), kuerzel(k), jahr, mo, ohneTabelle)
                 MonatKorrigiert(k, mo) = False
                 tagKorrektur = False
                 For I = 1 To kwAZ
-                    If kw(I).j = jahr And kw(I).m = mo And kw(I).a = an(k) Then
+                    If kw(I).j = jahr And kw(I).m = mo And kw(I).a = kuerzel(k) Then
                         If kw(I).t = 0 Then MonatKorrigiert(k, mo) = True Else tagKorrektur = True
                     End If
                 Next
@@ -122,9 +122,9 @@ Partial Public Class Form1
         ErtragswerteM_H = werte(0)
         ErtragswerteM_I1 = werte(1)
         ErtragswerteM_I2 = werte(2)
-        VorjahrErtragswerteM_H = Tabellenwerte("1596", "H", jahr - 1, 0, vorjahrFehlt)
-        VorjahrErtragswerteM_I1 = Tabellenwerte("1675", "I", jahr - 1, 0, vorjahrFehlt)
-        VorjahrErtragswerteM_I2 = Tabellenwerte("1665", "T", jahr - 1, 0, vorjahrFehlt)
+        VorjahrErtragswerteM_H = Tabellenwerte(ids(0), kuerzel(0), jahr - 1, 0, vorjahrFehlt)
+        VorjahrErtragswerteM_I1 = Tabellenwerte(ids(1), kuerzel(1), jahr - 1, 0, vorjahrFehlt)
+        VorjahrErtragswerteM_I2 = Tabellenwerte(ids(2), kuerzel(2), jahr - 1, 0, vorjahrFehlt)
     End Sub
 
     Private Function Stri_wag(ByVal wert As Double) As String
@@ -231,9 +231,9 @@ Partial Public Class Form1
         Chart3.ChartAreas(0).AxisX.Title = "Monate"
         Chart3.ChartAreas(0).AxisY.Title = "spezifischer Ertrag in kWh/(kWp*Monat)"
         For mo = 1 To 12
-            Chart3.Series("Home").Points.AddY(ErtragswerteM_H(mo) / 11.27)
-            Chart3.Series("Intego").Points.AddY(ErtragswerteM_I1(mo) / 29.88)
-            Chart3.Series("TV Vital").Points.AddY(ErtragswerteM_I2(mo) / 84.04)
+            Chart3.Series("Home").Points.AddY(ErtragswerteM_H(mo) / kwp(0))
+            Chart3.Series("Intego").Points.AddY(ErtragswerteM_I1(mo) / kwp(1))
+            Chart3.Series("TV Vital").Points.AddY(ErtragswerteM_I2(mo) / kwp(2))
         Next
         Chart3.Titles.Clear()
         Chart3.Titles.Add(TextBox5.Text)
@@ -258,9 +258,9 @@ Partial Public Class Form1
             ErtragswerteM_I2(0) += ErtragswerteM_I2(mo)
         Next
         For mo = 0 To 12
-            G(mo) = ErtragswerteM_H(mo) / 11.27
-            G1(mo) = ErtragswerteM_I1(mo) / 29.88
-            G2(mo) = ErtragswerteM_I2(mo) / 84.04
+            G(mo) = ErtragswerteM_H(mo) / kwp(0)
+            G1(mo) = ErtragswerteM_I1(mo) / kwp(1)
+            G2(mo) = ErtragswerteM_I2(mo) / kwp(2)
             rel1(mo) = If(G1(mo) <> 0, G(mo) / G1(mo), 0)
             rel2(mo) = If(G2(mo) <> 0, G(mo) / G2(mo), 0)
         Next
@@ -321,7 +321,7 @@ Partial Public Class Form1
     ' Letzter Tag mit Home-Wert in der Tagestabelle des Monats von gestern; aktuell, wenn das gestern ist.
     Private Sub AktualisierungPrüfen()
         Dim gestern As Date = Today.AddDays(-1)
-        Dim werte() As Double = Tabellenwerte("1596", "H", gestern.Year, gestern.Month, False)
+        Dim werte() As Double = Tabellenwerte(ids(0), kuerzel(0), gestern.Year, gestern.Month, False)
         Aktualisierungsstand_H = New Date(gestern.Year, gestern.Month, 1).AddDays(-1)
         For d = 1 To Date.DaysInMonth(gestern.Year, gestern.Month)
             If werte(d) > 0 Then Aktualisierungsstand_H = New Date(gestern.Year, gestern.Month, d)
@@ -346,7 +346,7 @@ Partial Public Class Form1
     Private Function EinpSeitAblesung() As Double
         Dim datum As String = If(RadioButton1.Checked, TextBox6.Text, TextBox7.Text)
         If Not IsDate(datum) Then Return 0
-        Return Tagesertraege(If(RadioButton1.Checked, "1596", "1675"), If(RadioButton1.Checked, "H", "I"), CDate(datum), Today.AddDays(-1), False).Sum
+        Return Tagesertraege(If(RadioButton1.Checked, ids(0), ids(1)), If(RadioButton1.Checked, kuerzel(0), kuerzel(1)), CDate(datum), Today.AddDays(-1), False).Sum
     End Function
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
@@ -428,7 +428,7 @@ Partial Public Class Form1
     Private Sub Button14_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button14.Click
         Dim namen() As String = {"Home", "Pellarex", "TV Vital"}
         Dim fehlt As Boolean = False
-        Dim werte As List(Of Double) = Tagesertraege(ids(Anlage - 1), an(Anlage - 1), DateTimePicker1.Value.Date, DateTimePicker2.Value.Date, fehlt)
+        Dim werte As List(Of Double) = Tagesertraege(ids(Anlage - 1), kuerzel(Anlage - 1), DateTimePicker1.Value.Date, DateTimePicker2.Value.Date, fehlt)
 
         Chart6.Series.Clear()
         Chart6.Titles.Clear()

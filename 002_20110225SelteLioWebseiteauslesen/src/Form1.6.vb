@@ -167,7 +167,7 @@ Partial Public Class Form1
 
     Private Sub Monatsgrafik()
         Dim erw() As Double = {erwart_h, erwart_i1, erwart_i2}
-        Dim n, summe(2), roll(2), rest(2) As Double
+        Dim n, summe(2), roll(2), rest(2), basis() As Double
         Dim zeile As New List(Of String)
         Dim werte(2)() As Double
         Dim vorjahr(2)() As Double
@@ -206,16 +206,15 @@ Partial Public Class Form1
         For Each r In {"Summe", "Jahr", "roll."}
             zeile.Clear()
             zeile.Add(r)
+            basis = If(r = "roll.", roll, summe)
             For k = 0 To 2
-                n = If(r = "roll.", roll(k), summe(k))
-                zeile.Add(If(r = "Jahr", "", Format(n, "####")))
+                zeile.Add(If(r = "Jahr", "", Format(basis(k), "####")))
             Next
             For k = 0 To 2
-                n = If(r = "roll.", roll(k), summe(k))
-                zeile.Add(If(r = "Jahr", "", Stri_wag(n / kwp(k))))
+                zeile.Add(If(r = "Jahr", "", Stri_wag(basis(k) / kwp(k))))
             Next
             For k = 0 To 2
-                n = If(r = "roll.", roll(k), summe(k)) / kwp(k) / erw(k) * 100
+                n = basis(k) / kwp(k) / erw(k) * 100
                 zeile.Add(If(r = "Jahr", n + rest(k), n).ToString("###"))
             Next
             ListView3.Items.Add(New ListViewItem(zeile.ToArray))
@@ -264,10 +263,12 @@ Partial Public Class Form1
             rel1(mo) = If(G1(mo) <> 0, G(mo) / G1(mo), 0)
             rel2(mo) = If(G2(mo) <> 0, G(mo) / G2(mo), 0)
         Next
+        ' Zeilen 1-12 die Monate, Zeile 13 die Summe aus Index 0.
         For mo = 1 To 13
-            s = If(mo = 13, "Summe", mo.ToString)
-            ListView4.Items.Add(New ListViewItem(New String() {s, Format(ErtragswerteM_H(mo Mod 13), "####"), Format(ErtragswerteM_I1(mo Mod 13), "####"), Format(ErtragswerteM_I2(mo Mod 13), "####"),
-                                Stri_wag(G(mo Mod 13)), Stri_wag(G1(mo Mod 13)), Stri_wag(G2(mo Mod 13)), Stri_wag(rel1(mo Mod 13)), Stri_wag(rel2(mo Mod 13))}))
+            Dim i As Integer = mo Mod 13
+            s = If(i = 0, "Summe", i.ToString)
+            ListView4.Items.Add(New ListViewItem(New String() {s, Format(ErtragswerteM_H(i), "####"), Format(ErtragswerteM_I1(i), "####"), Format(ErtragswerteM_I2(i), "####"),
+                                Stri_wag(G(i)), Stri_wag(G1(i)), Stri_wag(G2(i)), Stri_wag(rel1(i)), Stri_wag(rel2(i))}))
         Next
         ListView4.Items(12).BackColor = Color.Gray
         MonateMarkieren(ListView4)
